@@ -23,6 +23,17 @@ Public Class Form1
         FSNumerListu = 6
         SymbolTowaru = 9
     End Enum
+    ''' <summary>
+    ''' pwp_Typ values of the custom fields that the settings window accepts: Tekst for the built-in
+    ''' fields, Opisowa for a text field, nCałkowita for a dictionary id (joined to sl_Wlasny) and
+    ''' NId for an id from an SQL list.
+    ''' </summary>
+    Public Enum enumPolaWlTyp As Integer
+        Tekst = 0
+        Opisowa = 1
+        nCałkowita = 5
+        NId = 8
+    End Enum
 
 
     ''' <summary>
