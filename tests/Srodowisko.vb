@@ -26,7 +26,6 @@ Public Class Srodowisko
 
     Public Sub New()
         If Directory.Exists(Katalog) Then Directory.Delete(Katalog, True)
-        Directory.CreateDirectory(Poczta)
         Directory.CreateDirectory(KatalogProgramu)
         Environment.SetEnvironmentVariable("XDG_DATA_HOME", Path.Combine(Katalog, "dane"))
         serwery.Add(Proces("mono", $"SqlServerStub.exe {PortSql} sa Haslo123 ""{KatalogBaz}"""))
@@ -205,3 +204,49 @@ Public Class Dialogi
         If bledy.Count > 0 Then Throw New AggregateException(bledy)
     End Sub
 End Class
+
+''' <summary>Data of a configured company: settings, a flag and orders, as GT and the settings window leave them.</summary>
+Public Module Dane
+    Public Const Alert As String = "alert@example.com"
+    Public Const Klient As String = "klient@example.com"
+
+    ''' <summary>A new database with a readiness flag and a second warehouse, the window started and the mail settings stored.</summary>
+    Public Function StartSkonfigurowany() As Form1
+        Srodowisko.NowaBaza()
+        Srodowisko.Wykonaj("INSERT INTO fl__Flagi VALUES (7, 8, 'Gotowe do wysyłki')")
+        Srodowisko.Wykonaj("INSERT INTO sl_Magazyn VALUES (2, 'M2', 'Magazyn drugi')")
+        Dim f = Srodowisko.StartOkna()
+        f.konf.VStr1 = Alert
+        f.konf.VStr2 = "sklep@example.com"
+        f.konf.VStr3 = "sklep"
+        f.konf.VStr4 = PassCode("tajne")
+        f.konf.VStr5 = "127.0.0.1"
+        f.konf.VInt1 = Srodowisko.PortSmtp
+        f.konf.VInt7 = 7
+        Assert.True(f.konf.WriteConfig())
+        Return f
+    End Function
+
+    ''' <summary>The pw_Dane column of the field whose id is stored in a setting.</summary>
+    Public Function Kolumna(idPola As Integer) As String
+        Return CStr(Srodowisko.Wykonaj("SELECT pwp_Pole FROM pw_Pole WHERE pwp_Id=" & idPola))
+    End Function
+
+    ''' <summary>
+    ''' An order (dok_Typ 16) of a customer with one item: 3 pcs at 100.00 net, 10 % discount, VAT 23 %.
+    ''' statusWys is the notice status field, email the order's e-mail field.
+    ''' </summary>
+    Public Sub Zamowienie(f As Form1, id As Integer, Optional statusWys As Integer = 2, Optional email As String = Klient, Optional status As Integer = 6,
+                          Optional mag As Integer = 1, Optional flaga As Integer = 0, Optional data As String = Nothing)
+        data = If(data, Date.Today.ToString("yyyy-MM-dd\T10:00:00"))
+        Srodowisko.Wykonaj($"INSERT INTO adr_Historia VALUES ({id}, 'Klient {id} Sp. z o.o.', 'ul. Długa {id}', '00-001', 'Warszawa')
+            INSERT INTO kh__Kontrahent (kh_Id, kh_EMail) VALUES ({id}, 'glowny{id}@example.com')
+            INSERT INTO dok__Dokument (dok_Id, dok_Typ, dok_Nr, dok_NrPelny, dok_NrPelnyOryg, dok_DataWyst, dok_TerminRealizacji, dok_CenyTyp, dok_WartNetto, dok_WartBrutto, dok_Waluta, dok_WalutaKurs, dok_Status, dok_StatusEx, dok_PlatnikId, dok_PlatnikAdreshId, dok_MagId)
+                VALUES ({id}, 16, {id}, 'ZK {id}/MAG/2026', 'KL-{id}', '{data}', '{data}', 0, 270, 332.1, 'PLN', 1, {status}, 0, {id}, {id}, {mag})
+            INSERT INTO pw_Dane (pwd_TypObiektu, pwd_IdObiektu, {Kolumna(f.konf.VInt3)}, {Kolumna(f.konf.VInt4)}) VALUES (-8, {id}, {statusWys}, '{email}')
+            INSERT INTO tw__Towar (tw_Id, tw_Symbol, tw_Nazwa) VALUES ({id}, 'TW-{id}', 'Towar {id}')
+            INSERT INTO dok_Pozycja (ob_Id, ob_Znak, ob_TowId, ob_TowRodzaj, ob_Rabat, ob_Ilosc, ob_Jm, ob_VatProc, ob_CenaNetto, ob_CenaBrutto, ob_CenaMag, ob_CenaWaluta, ob_WartMag, ob_DokHanId, ob_DokHanLp)
+                VALUES ({id}, 1, {id}, 1, 10, 3, 'szt.', 23, 100, 123, 0, 100, 0, {id}, 1)")
+        If flaga > 0 Then Srodowisko.Wykonaj($"INSERT INTO fl_Wartosc (flw_IdGrupyFlag, flw_IdFlagi, flw_IdObiektu) VALUES (8, {flaga}, {id})")
+    End Sub
+End Module

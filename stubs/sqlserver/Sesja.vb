@@ -189,6 +189,7 @@ Public Class Sesja
                     End Using
                 End Using
             Catch ex As Exception
+                Console.WriteLine("Error: " & ex.Message.Replace(vbLf, " ") & " in: " & polecenia(i))
                 w.Blad(50000, 16, ex.Message.Replace(vbLf, " "))
                 w.Done(tokenDone, 2 Or If(rpc, 1, 0), 0, 0)
                 blad = True

@@ -57,8 +57,34 @@ Public Module TSql
             If p.Trim() = "" Then Continue For
             Dim top = Regex.Match(p, "^\s*SELECT\s+TOP\s*\(?\s*(\d+)\s*\)?\s", Opcje)
             If top.Success Then p = "SELECT " & p.Substring(top.Length) & " LIMIT " & top.Groups(1).Value
+            p = Aliasy(p)
             polecenia.Add(Regex.Replace(p, Literal, Function(m) literaly(CInt(m.Groups(1).Value))).Trim())
         Next
         Return polecenia
+    End Function
+
+    ''' <summary>
+    ''' T-SQL's ORDER BY finds a select-list column by its name; SQLite only by its alias, so a
+    ''' plain T.column of the select list gets the alias column.
+    ''' </summary>
+    Private Function Aliasy(p As String) As String
+        Dim m = Regex.Match(p, "^\s*SELECT\s+", Opcje)
+        If Not m.Success Then Return p
+        Dim glebokosc = 0
+        Dim poczatek = m.Length
+        Dim wynik As New Text.StringBuilder(p.Substring(0, poczatek))
+        For i = poczatek To p.Length
+            Dim koniec = i = p.Length OrElse (glebokosc = 0 AndAlso Regex.IsMatch(p.Substring(i), "^FROM\b", Opcje) AndAlso Not Char.IsLetterOrDigit(p(i - 1)))
+            If i < p.Length AndAlso p(i) = "("c Then glebokosc += 1
+            If i < p.Length AndAlso p(i) = ")"c Then glebokosc -= 1
+            If koniec OrElse (glebokosc = 0 AndAlso p(i) = ","c) Then
+                Dim pozycja = p.Substring(poczatek, i - poczatek)
+                wynik.Append(Regex.Replace(pozycja, "^(\s*\w+\.(\w+))(\s*)$", "$1 AS $2$3"))
+                If koniec Then Return wynik.Append(p.Substring(i)).ToString()
+                wynik.Append(","c)
+                poczatek = i + 1
+            End If
+        Next
+        Return p
     End Function
 End Module
