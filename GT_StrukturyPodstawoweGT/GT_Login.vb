@@ -11,10 +11,10 @@ Public Class GT_Login
     Public GTHaslo As String = ""
     Public GTMagazynId As Integer = -1
     Public GTKasaId As Integer = -1
-    Friend WithEvents cmb_uzytkownik As New ComboBox With {.Location = New Point(100, 12), .Width = 200, .DropDownStyle = ComboBoxStyle.DropDownList}
-    Friend WithEvents tx_haslo As New TextBox With {.Location = New Point(100, 42), .Width = 200, .UseSystemPasswordChar = True}
-    Friend WithEvents bt_ok As New Button With {.Location = New Point(140, 74), .Text = "Zaloguj"}
-    Friend WithEvents bt_anuluj As New Button With {.Location = New Point(225, 74), .Text = "Anuluj", .DialogResult = DialogResult.Cancel}
+    Public WithEvents cmb_uzytkownik As New ComboBox With {.Location = New Point(100, 12), .Width = 200, .DropDownStyle = ComboBoxStyle.DropDownList}
+    Public WithEvents tx_haslo As New TextBox With {.Location = New Point(100, 42), .Width = 200, .UseSystemPasswordChar = True}
+    Public WithEvents bt_ok As New Button With {.Location = New Point(140, 74), .Text = "Zaloguj"}
+    Public WithEvents bt_anuluj As New Button With {.Location = New Point(225, 74), .Text = "Anuluj", .DialogResult = DialogResult.Cancel}
     Private ReadOnly uzytkownicy As New DataTable
 
     Public Sub New()

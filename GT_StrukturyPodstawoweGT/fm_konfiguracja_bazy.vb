@@ -29,14 +29,14 @@ Public Class fm_konfiguracja_bazy
     Public com_GTUserNazwiskoImie As String = ""
     Public com_GTUserPasswd As String = ""
 
-    Friend WithEvents tx_serwer As New TextBox With {.Location = New Point(120, 12), .Width = 260}
-    Friend WithEvents ch_winauth As New CheckBox With {.Location = New Point(120, 40), .Width = 260, .Text = "Uwierzytelnianie Windows"}
-    Friend WithEvents tx_login As New TextBox With {.Location = New Point(120, 68), .Width = 260}
-    Friend WithEvents tx_haslo As New TextBox With {.Location = New Point(120, 96), .Width = 260, .UseSystemPasswordChar = True}
-    Friend WithEvents bt_polacz As New Button With {.Location = New Point(120, 124), .Width = 260, .Text = "Połącz i pokaż bazy"}
-    Friend WithEvents lb_bazy As New ListBox With {.Location = New Point(120, 154), .Size = New Size(260, 130)}
-    Friend WithEvents bt_ok As New Button With {.Location = New Point(220, 292), .Text = "OK"}
-    Friend WithEvents bt_anuluj As New Button With {.Location = New Point(305, 292), .Text = "Anuluj", .DialogResult = DialogResult.Cancel}
+    Public WithEvents tx_serwer As New TextBox With {.Location = New Point(120, 12), .Width = 260}
+    Public WithEvents ch_winauth As New CheckBox With {.Location = New Point(120, 40), .Width = 260, .Text = "Uwierzytelnianie Windows"}
+    Public WithEvents tx_login As New TextBox With {.Location = New Point(120, 68), .Width = 260}
+    Public WithEvents tx_haslo As New TextBox With {.Location = New Point(120, 96), .Width = 260, .UseSystemPasswordChar = True}
+    Public WithEvents bt_polacz As New Button With {.Location = New Point(120, 124), .Width = 260, .Text = "Połącz i pokaż bazy"}
+    Public WithEvents lb_bazy As New ListBox With {.Location = New Point(120, 154), .Size = New Size(260, 130)}
+    Public WithEvents bt_ok As New Button With {.Location = New Point(220, 292), .Text = "OK"}
+    Public WithEvents bt_anuluj As New Button With {.Location = New Point(305, 292), .Text = "Anuluj", .DialogResult = DialogResult.Cancel}
     Private plik As String
     Private wersja As Integer
 

@@ -55,15 +55,19 @@ Public Class Srodowisko
 
     ''' <summary>A new company database from gt.sql, saved as the database the program opens.</summary>
     Public Shared Function NowaBaza() As String
-        licznik += 1
-        Baza = "Firma" & licznik
-        Proces("mono", $"SqlServerStub.exe --create {Baza} ""{KatalogBaz}""").WaitForExit()
+        Baza = UtworzBaze()
         File.WriteAllText(Path.Combine(KatalogProgramu, "KonfiguracjaBazy.xml"),
                           $"<Baza Serwer=""127.0.0.1,{PortSql}"" Login=""sa"" Haslo=""{PassCode("Haslo123")}"" WinAuth=""False"" Baza=""{Baza}"" />")
         For Each m In Directory.GetFiles(Poczta, "*", SearchOption.AllDirectories)
             File.Delete(m)
         Next
         Return Baza
+    End Function
+
+    Public Shared Function UtworzBaze() As String
+        licznik += 1
+        Proces("mono", $"SqlServerStub.exe --create Firma{licznik} ""{KatalogBaz}""").WaitForExit()
+        Return "Firma" & licznik
     End Function
 
     Public Shared Function Polaczenie() As SqlConnection
@@ -86,9 +90,14 @@ Public Class Srodowisko
         Return f
     End Function
 
-    ''' <summary>The program's exe in its own process (unattended runs end it with End).</summary>
-    Public Shared Function StartProcesu(argumenty As String) As Integer
-        Dim p = Proces("mono", "PotwierdzanieZamowienGT.exe " & argumenty)
+    ''' <summary>Raises a LinkLabel's click as a mouse click does.</summary>
+    Public Shared Sub Klik(link As LinkLabel)
+        GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
+    End Sub
+
+    ''' <summary>An exe of the test folder in its own process (End ends the program's).</summary>
+    Public Shared Function StartProcesu(exe As String, argumenty As String) As Integer
+        Dim p = Proces("mono", exe & " " & argumenty)
         Assert.True(p.WaitForExit(120000))
         Return p.ExitCode
     End Function
@@ -249,4 +258,22 @@ Public Module Dane
                 VALUES ({id}, 1, {id}, 1, 10, 3, 'szt.', 23, 100, 123, 0, 100, 0, {id}, 1)")
         If flaga > 0 Then Srodowisko.Wykonaj($"INSERT INTO fl_Wartosc (flw_IdGrupyFlag, flw_IdFlagi, flw_IdObiektu) VALUES (8, {flaga}, {id})")
     End Sub
+
+    ''' <summary>An invoice (dok_Typ 2) of the order zk, with courier DHL, a waybill, a delivery address and a card amount.</summary>
+    Public Sub Faktura(f As Form1, zk As Integer)
+        Dim id = zk + 100
+        Dim dhl = Srodowisko.Wykonaj("SELECT sw_Id FROM sl_Wlasny WHERE sw_Nazwa='DHL'")
+        Srodowisko.Wykonaj($"INSERT INTO adr_Historia VALUES ({id}, 'Odbiorca {id}', 'ul. Krótka 5', '30-001', 'Kraków')
+            INSERT INTO dok__Dokument (dok_Id, dok_Typ, dok_Nr, dok_NrPelny, dok_DoDokId, dok_DataWyst, dok_WartNetto, dok_WartBrutto, dok_Waluta, dok_WalutaKurs, dok_Status, dok_StatusEx, dok_PlatnikId, dok_PlatnikAdreshId, dok_AdresDostawyAdreshId, dok_MagId, dok_KwKarta)
+                VALUES ({id}, 2, {id}, 'FS {id}/MAG/2026', {zk}, '{Date.Today:yyyy-MM-dd}T12:00:00', 270, 332.1, 'PLN', 1, 0, 0, {zk}, {zk}, {id}, 1, 332.1)
+            INSERT INTO pw_Dane (pwd_TypObiektu, pwd_IdObiektu, {Kolumna(f.konf.VInt5)}, {Kolumna(f.konf.VInt6)}) VALUES (-2, {id}, {dhl}, 'LP{id}')
+            INSERT INTO dok_Pozycja (ob_Id, ob_Znak, ob_TowId, ob_TowRodzaj, ob_Rabat, ob_Ilosc, ob_Jm, ob_VatProc, ob_CenaNetto, ob_CenaBrutto, ob_CenaMag, ob_CenaWaluta, ob_WartMag, ob_DokHanId, ob_DokHanLp)
+                VALUES ({id}, 1, {zk}, 1, 10, 3, 'szt.', 23, 100, 123, 0, 100, 0, {id}, 1)
+            UPDATE dok__Dokument SET dok_Status=8 WHERE dok_Id={zk}")
+    End Sub
+
+    ''' <summary>The notice status field of an order.</summary>
+    Public Function StatusWysylki(f As Form1, zk As Integer) As Integer
+        Return CInt(Srodowisko.Wykonaj($"SELECT {Kolumna(f.konf.VInt3)} FROM pw_Dane WHERE pwd_TypObiektu=-8 AND pwd_IdObiektu={zk}"))
+    End Function
 End Module
