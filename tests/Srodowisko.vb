@@ -172,12 +172,15 @@ Public Class Dialogi
         For Each f In Application.OpenForms.Cast(Of Form).ToList()
             If Not f.Visible OrElse Not f.Modal OrElse obsluzone.Contains(f) Then Continue For
             obsluzone.Add(f)
-            Try
-                Obsluz(f)
-            Catch ex As Exception
-                bledy.Add(ex)
-                f.Close()
-            End Try
+            ' Posted, so that this tick ends and the timer answers the dialogs the action opens.
+            f.BeginInvoke(New Action(Sub()
+                                         Try
+                                             Obsluz(f)
+                                         Catch ex As Exception
+                                             bledy.Add(ex)
+                                             f.Close()
+                                         End Try
+                                     End Sub))
         Next
     End Sub
 
