@@ -95,6 +95,11 @@ Public Class Srodowisko
         GetType(LinkLabel).GetMethod("OnLinkClicked", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
     End Sub
 
+    ''' <summary>Presses F5 in the window.</summary>
+    Public Shared Sub F5(f As Form)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {New KeyEventArgs(Keys.F5)})
+    End Sub
+
     ''' <summary>An exe of the test folder in its own process (End ends the program's).</summary>
     Public Shared Function StartProcesu(exe As String, argumenty As String) As Integer
         Dim p = Proces("mono", exe & " " & argumenty)
