@@ -5,7 +5,7 @@
 # (/ZK, /FS).
 set -e
 cd "$(dirname "$0")"
-export LANG=pl_PL.UTF-8 MONO_IOMAP=all
+export LANG=pl_PL.UTF-8
 dotnet build -nologo -v q stubs/sqlserver >/dev/null
 dotnet build -nologo -v q src >/dev/null
 mkdir -p .run/sql .run/mail
