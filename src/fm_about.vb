@@ -4,8 +4,8 @@
 Public Class fm_about
     Inherits Form
 
-    Friend WithEvents lb_opis As New Label With {.Location = New Point(12, 12), .Size = New Size(330, 110)}
-    Friend WithEvents bt_ok As New Button With {.Location = New Point(267, 128), .Text = "OK", .DialogResult = DialogResult.OK}
+    Friend lb_opis As New Label With {.Location = New Point(12, 12), .Size = New Size(330, 110)}
+    Friend bt_ok As New Button With {.Location = New Point(267, 128), .Text = "OK", .DialogResult = DialogResult.OK}
 
     Public Sub New()
         Text = "O programie"

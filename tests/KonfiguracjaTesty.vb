@@ -29,6 +29,8 @@ Public Class KonfiguracjaTesty
                                           Assert.False(k.gr_potwier_zam.Enabled)
                                           Srodowisko.Klik(k.lb_magazyny)
                                           Assert.Equal("M2 - Magazyn drugi", k.lb_magazyny.Text)
+                                          k.bt_info_tag.PerformClick()
+                                          Assert.Contains("{ZKPOZ} - Pozycje zamówienia", d.Tekst())
                                           k.tx_msgTemat_korekta.Text = "POPRAWKA"
                                           k.tx_smtp_haslo.Text = "nowe"
                                           k.bt_zapisz.PerformClick()

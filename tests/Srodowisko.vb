@@ -130,7 +130,7 @@ Public Class Srodowisko
         Dim bajty As New List(Of Byte)
         Dim i = 0
         While i < s.Length
-            If s(i) = "="c AndAlso i + 2 < s.Length + 0 AndAlso Uri.IsHexDigit(s(i + 1)) AndAlso Uri.IsHexDigit(s(i + 2)) Then
+            If s(i) = "="c AndAlso i + 2 < s.Length AndAlso Uri.IsHexDigit(s(i + 1)) AndAlso Uri.IsHexDigit(s(i + 2)) Then
                 bajty.Add(Convert.ToByte(s.Substring(i + 1, 2), 16))
                 i += 3
             Else

@@ -96,7 +96,8 @@ Public Class Tokeny
         End While
         Dim rodzaje(n - 1) As Rodzaj
         For i = 0 To n - 1
-            rodzaje(i) = UstalRodzaj(r.GetDataTypeName(i), wiersze.Select(Function(w) w(i)).Where(Function(x) Not IsDBNull(x) AndAlso x IsNot Nothing).ToList())
+            Dim kolumna = i
+            rodzaje(i) = UstalRodzaj(r.GetDataTypeName(i), wiersze.Select(Function(w) w(kolumna)).Where(Function(x) Not IsDBNull(x) AndAlso x IsNot Nothing).ToList())
         Next
         Bajt(&H81)
         Dwa(n)
