@@ -169,8 +169,9 @@ Public Class Tokeny
     End Sub
 End Class
 
-''' <summary>Reads the values of RPC parameters (int, bit, float, datetime, n/varchar).</summary>
+''' <summary>Reads the values of RPC parameters (int, bit, float, datetime, nvarchar).</summary>
 Public Class Czytnik
+    Private Shared ReadOnly Dzien0 As New Date(1900, 1, 1)
     Private ReadOnly m As Byte()
     Private poz As Integer
 
@@ -206,21 +207,17 @@ Public Class Czytnik
                 If dl = 0 Then Return DBNull.Value
                 Dim p = poz - dl
                 If typ = &H68 Then Return m(p) <> 0
-                If typ = &H6D Then Return If(dl = 8, BitConverter.ToDouble(m, p), CDbl(BitConverter.ToSingle(m, p)))
-                If typ = &H6F Then
-                    If dl = 4 Then Return New Date(1900, 1, 1).AddDays(BitConverter.ToUInt16(m, p)).AddMinutes(BitConverter.ToUInt16(m, p + 2))
-                    Return New Date(1900, 1, 1).AddDays(BitConverter.ToInt32(m, p)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(m, p + 4) / 0.3))
-                End If
+                If typ = &H6D Then Return BitConverter.ToDouble(m, p)
+                If typ = &H6F Then Return Dzien0.AddDays(BitConverter.ToInt32(m, p)).AddMilliseconds(Math.Round(BitConverter.ToUInt32(m, p + 4) / 0.3))
                 Select Case dl
                     Case 1 : Return CInt(m(p))
                     Case 2 : Return CInt(BitConverter.ToInt16(m, p))
                     Case 4 : Return BitConverter.ToInt32(m, p)
                     Case Else : Return BitConverter.ToInt64(m, p)
                 End Select
-            Case &HE7, &HA7, &HEF, &HAF
+            Case &HE7
                 Dim maks = Dwa()
                 poz += 5
-                Dim kodowanie = If(typ = &HE7 OrElse typ = &HEF, Encoding.Unicode, Encoding.GetEncoding(1250))
                 If maks = &HFFFF Then
                     Dim calosc = BitConverter.ToUInt64(m, poz)
                     poz += 8
@@ -233,12 +230,12 @@ Public Class Czytnik
                         bufor.Write(m, poz, kawalek)
                         poz += kawalek
                     Loop
-                    Return kodowanie.GetString(bufor.ToArray())
+                    Return Encoding.Unicode.GetString(bufor.ToArray())
                 End If
                 Dim dlugosc = Dwa()
                 If dlugosc = &HFFFF Then Return DBNull.Value
                 poz += dlugosc
-                Return kodowanie.GetString(m, poz - dlugosc, dlugosc)
+                Return Encoding.Unicode.GetString(m, poz - dlugosc, dlugosc)
             Case Else
                 Throw New NotSupportedException("TDS type " & typ.ToString("X2"))
         End Select
