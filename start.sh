@@ -8,7 +8,7 @@ cd "$(dirname "$0")"
 export LANG=pl_PL.UTF-8
 dotnet build -nologo -v q stubs/sqlserver >/dev/null
 dotnet build -nologo -v q src >/dev/null
-mkdir -p .run/sql .run/mail
+mkdir -p .run/sql .run/mail/tmp .run/mail/new .run/mail/cur
 stub=stubs/sqlserver/bin/Debug/net48/SqlServerStub.exe
 mono "$stub" --create Firma .run/sql >/dev/null
 if ! (exec 3<>/dev/tcp/127.0.0.1/14330) 2>/dev/null; then

@@ -7,7 +7,7 @@ Public Class AutomatTesty
     Private Shared Function TrzyZamowienia() As Form1
         Dim f = StartSkonfigurowany()
         Zamowienie(f, 51)
-        Zamowienie(f, 52, statusWys:=3, flaga:=7)
+        Zamowienie(f, 52, statusWys:=3, flaga:=2)
         Zamowienie(f, 53, statusWys:=4)
         Faktura(f, 53)
         f.Close()

@@ -10,7 +10,7 @@ Public Class ListaTesty
         Using d As New Dialogi()
             Dim f = StartSkonfigurowany()
             Zamowienie(f, 21)
-            Zamowienie(f, 22, statusWys:=3, flaga:=7)
+            Zamowienie(f, 22, statusWys:=3, flaga:=2)
             Zamowienie(f, 23, statusWys:=3)
             Zamowienie(f, 24, statusWys:=3)
             Faktura(f, 24)

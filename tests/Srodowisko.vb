@@ -227,10 +227,9 @@ Public Module Dane
     Public Const Alert As String = "alert@example.com"
     Public Const Klient As String = "klient@example.com"
 
-    ''' <summary>A new database with a readiness flag and a second warehouse, the window started and the mail settings stored.</summary>
+    ''' <summary>A new database with a second warehouse, the window started, the mail settings stored and gt.sql's flag 2 marking a ready order.</summary>
     Public Function StartSkonfigurowany() As Form1
         Srodowisko.NowaBaza()
-        Srodowisko.Wykonaj("INSERT INTO fl__Flagi VALUES (7, 8, 'Gotowe do wysyłki')")
         Srodowisko.Wykonaj("INSERT INTO sl_Magazyn VALUES (2, 'M2', 'Magazyn drugi')")
         Dim f = Srodowisko.StartOkna()
         f.konf.VStr1 = Alert
@@ -239,7 +238,7 @@ Public Module Dane
         f.konf.VStr4 = PassCode("tajne")
         f.konf.VStr5 = "127.0.0.1"
         f.konf.VInt1 = Srodowisko.PortSmtp
-        f.konf.VInt7 = 7
+        f.konf.VInt7 = 2
         Assert.True(f.konf.WriteConfig())
         Return f
     End Function

@@ -32,7 +32,7 @@ Public Class WysylkaTesty
     Public Sub Gotowosc_tylko_z_flaga_i_gdy_wlaczona()
         Using d As New Dialogi()
             Dim f = StartSkonfigurowany()
-            Zamowienie(f, 31, statusWys:=3, flaga:=7)
+            Zamowienie(f, 31, statusWys:=3, flaga:=2)
             Zamowienie(f, 32, statusWys:=3)
             f.bt_ZamReal.PerformClick()
             Dim m = Srodowisko.Maile()
