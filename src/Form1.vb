@@ -791,11 +791,12 @@ Public Class Form1
         '----------------------------------Koniec Bazy -----------------------------------
         '----------------------------------------------------------------------------------------
         WybranyOkres.Init(lk_Okres, enumWyborDatyOkresy.Ostatnie30Dni)
+        RemoveHandler WybranyOkres.PoZmianieDaty, AddressOf reload_log
         AddHandler WybranyOkres.PoZmianieDaty, AddressOf reload_log
 
         ' VBool3 marks that the custom fields were set up. The field arrays are reloaded
-        ' afterwards so PodajNazwePola finds the new fields. ZalozPolaWlasne always sets VBool3,
-        ' so this block runs once.
+        ' afterwards so PodajNazwePola finds the new fields. ZalozPolaWlasne sets VBool3 in a
+        ' window run, so this block runs once.
         If Not konf.VBool3 Then
             ZalozPolaWlasne()
             If Not Init_Form() Then
@@ -1152,7 +1153,7 @@ Public Class Form1
                     emailDo = _strPlatnikEmailGodne.Trim
                 Else
                     ' A missing address sets _res to False, which skips the placeholder filling
-                    ' below; the message is added to the result.
+                    ' and the send below; the message is added to the result.
                     _res = False
                     _Wynik += "Brak adresu email do wysyłki zamówienia"
                 End If
@@ -1202,7 +1203,7 @@ Public Class Form1
                         End If
                         If _DrFS("KurierNr").ToString.Trim.Length > 0 Then
                             _strFSNrListu = _DrFS("KurierNr").ToString.Trim
-                        ElseIf _DrKorFS IsNot Nothing AndAlso _DrKorFS("Kurier").ToString.Trim.Length > 0 Then
+                        ElseIf _DrKorFS IsNot Nothing AndAlso _DrKorFS("KurierNr").ToString.Trim.Length > 0 Then
                             _strFSNrListu = _DrKorFS("KurierNr").ToString.Trim
                         End If
                         'Możliwe opcje
@@ -1258,7 +1259,7 @@ Public Class Form1
                             End If
                             If _DrFS IsNot Nothing AndAlso _DrFS("KurierNr").ToString.Trim.Length > 0 Then
                                 _strFSNrListu = _DrFS("KurierNr").ToString.Trim
-                            ElseIf _DrKorFS IsNot Nothing AndAlso _DrKorFS("Kurier").ToString.Trim.Length > 0 Then
+                            ElseIf _DrKorFS IsNot Nothing AndAlso _DrKorFS("KurierNr").ToString.Trim.Length > 0 Then
                                 _strFSNrListu = _DrKorFS("KurierNr").ToString.Trim
                             End If
                             If Not IsDBNull(_DrKorFS("dok_AdresDostawyAdreshId")) AndAlso _DrKorFS("dok_AdresDostawyAdreshId") > 0 Then
@@ -1319,8 +1320,12 @@ DalejNaDokumentSprzedazy:
             End If
             '-------------------------------------------------------------------------------------
             _BodyHTML += "</BODY></HTML>" & vbNewLine
-            'wysłanie maila
-            _StrWyn = SendEmail(emailOd, emailDo, smtpLogin, smtpHaslo, smtpServer, msgTemat, _BodyHTML, smtpPort, Nothing, True, konf.VBool5, "", "", "", True, False, "Wysyłka Zamowien RALSAZA")
+            'wysłanie maila tylko gdy dane dokumentów zostały odczytane
+            If _res Then
+                _StrWyn = SendEmail(emailOd, emailDo, smtpLogin, smtpHaslo, smtpServer, msgTemat, _BodyHTML, smtpPort, Nothing, True, konf.VBool5, "", "", "", True, False, "Wysyłka Zamowien RALSAZA")
+            Else
+                _StrWyn = "    !!!! Nie wysłano powiadomienia"
+            End If
             _Wynik += _StrWyn
             ' Test sends change no status and write no log row.
             If Not test Then
@@ -1357,7 +1362,7 @@ DalejNaDokumentSprzedazy:
                 ParWysylki(5).SqlDbType = SqlDbType.Int
                 ParWysylki(6) = New SqlParameter("@NR", If(Not IsDBNull(_DrZamA("dok_NrPelny")), _DrZamA("dok_NrPelny").ToString, ""))
                 ParWysylki(6).SqlDbType = SqlDbType.NVarChar
-                If Not sql_Exec(Myconn.SqlConn, _res, _SQLA, Nothing, Nothing, ParWysylki) Then
+                If Not sql_Exec(Myconn.SqlConn, True, _SQLA, Nothing, Nothing, ParWysylki) Then
                     _Wynik += vbNewLine + "  !!!! Błąd zapisu do logu informacji o wysyłce Email"
                 End If
             End If
@@ -1426,6 +1431,8 @@ DalejNaDokumentSprzedazy:
         Dim ResTr As Boolean = True
         Dim sql(-1) As String
         Dim Typy() As Integer = {-2, -33, -34, -4, -44, -45}
+        ' An unattended run asks nothing; the fields are set up at the next start in a window.
+        If SynchAutomatZK Or SynchAutomatALL Then Exit Sub
         ' The answer picks an extended contractor field (Yes) or a built-in kh_Pole column (No)
         ' for the contractor e-mail.
         If MsgBox("Czy posiadasz licencję na Czerwony lub Zielony lub Niebieski Plus dla Insert GT",
@@ -1597,7 +1604,7 @@ DalejNaDokumentSprzedazy:
     ''' </summary>
     Private Function PodajDateZamowienStart() As DateTime
         Dim _Wartosc As DateTime = New DateTime(1980, 1, 1)
-        If Not String.IsNullOrEmpty(konf2.VStr4) AndAlso konf2.VStr4.Length > 0 AndAlso IsDate(konf.VStr4) AndAlso DateTime.TryParse(konf.VStr4, _Wartosc) Then
+        If Not String.IsNullOrEmpty(konf2.VStr4) AndAlso konf2.VStr4.Length > 0 AndAlso IsDate(konf2.VStr4) AndAlso DateTime.TryParse(konf2.VStr4, _Wartosc) Then
         Else
             _Wartosc = New DateTime(1980, 1, 1)
         End If
@@ -1868,7 +1875,7 @@ DalejNaDokumentSprzedazy:
         Dim FilterZkSql As String = "d.dok_Status IN (6,7,8) AND ISNULL (PW." & PodajNazwePola(IdPolaEnum.ZamowienieStatus).PoleSQL & ",-1)=3"
         Dim SQLZesp As String = ""
         ' A configured flag or category is used only if it is found in the lists loaded by
-        ' Init_Form. With both found, an order passes if it has either one.
+        ' Init_Form. With both found, an order passes if it has either one; with none found, none.
         If konf.VInt7 > 0 Then 'Sprawdzam filtrowanie po fladze
             For i = 0 To DTFlagiZam.Rows.Count - 1
                 If DTFlagiZam.Rows(i)("flg_id") = konf.VInt7 Then
@@ -1887,7 +1894,7 @@ DalejNaDokumentSprzedazy:
             Next
             If IdKategoriaZam > 0 Then SQLZesp = If(IdFlagiZamow > 0, "(" & SQLZesp + " OR ", "") & "ISNULL (D.dok_KatId,-1)=" & IdKategoriaZam.ToString & If(IdFlagiZamow > 0, ")", "")
         End If
-        FilterZkSql += If(konf.VInt7 > 0 Or konf.VInt8 > 0, " AND " & SQLZesp, "")
+        FilterZkSql += If(konf.VInt7 > 0 Or konf.VInt8 > 0, " AND " & If(SQLZesp.Length > 0, SQLZesp, "1=0"), "")
         Select Case rodzaj
             Case 1 '--- Wszystkie zamówienia oczekujące na dowolne powiadomienie
                 SQLQry += " d.dok_Status IN (6,7,8) AND (ISNULL (PW." & PodajNazwePola(IdPolaEnum.ZamowienieStatus).PoleSQL & ",-1)=2 " & vbNewLine

@@ -24,6 +24,12 @@ Public Class WysylkaTesty
             Assert.Equal(3, m.Count)
             Assert.Contains({Klient, "KOREKTA Potwierdzenie przyjęcia zamówienia"}, m.Select(Function(x) x.Take(2).ToArray()))
             Assert.Contains({"glowny12@example.com", "Potwierdzenie przyjęcia zamówienia"}, m.Select(Function(x) x.Take(2).ToArray()))
+            ' When the item query fails (the product symbol field is gone), nothing is mailed and the status stays.
+            f.konf.VInt9 = 999
+            Srodowisko.Wykonaj($"UPDATE pw_Dane SET {Kolumna(f.konf.VInt3)}=2 WHERE pwd_IdObiektu=11")
+            f.bt_ZamPotw.PerformClick()
+            Assert.Equal(3, Srodowisko.Maile().Count)
+            Assert.Equal(2, StatusWysylki(f, 11))
             f.Close()
         End Using
     End Sub
@@ -43,6 +49,13 @@ Public Class WysylkaTesty
             f.konf.VBool1 = False
             f.bt_ZamReal.PerformClick()
             Assert.Contains("Wysyłka potwierdzeń realizacji jest wyłączona w konfiguracji programu", d.Tekst())
+            Assert.Single(Srodowisko.Maile())
+            ' A flag no longer among GT's flags matches no order, and the query still runs.
+            f.konf.VBool1 = True
+            f.konf.VInt7 = 99
+            d.Komunikaty.Clear()
+            f.bt_ZamReal.PerformClick()
+            Assert.Empty(d.Komunikaty)
             Assert.Single(Srodowisko.Maile())
             f.Close()
         End Using
