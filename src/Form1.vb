@@ -552,7 +552,7 @@ Public Class Form1
         FormKonfig.Dispose()
 
         If Myconn.GTWersja < 5700 Then
-            blad("Wersja GT starsza niż wymagana 1.57. Dalsza praca nie możliwa.")
+            If Not SynchAutomatALL AndAlso Not SynchAutomatZK Then blad("Wersja GT starsza niż wymagana 1.57. Dalsza praca nie możliwa.")
             zapisz_log("Wersja GT starsza niż wymagana 1.57. Dalsza praca nie możliwa.", True)
             If SynchAutomatZK Or SynchAutomatALL Then
                 '-----------------------------------------------------------
