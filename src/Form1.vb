@@ -129,7 +129,7 @@ Public Class Form1
 
     Private Sub KonfiguracjaToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles KonfiguracjaToolStripMenuItem.Click
         Dim f As New fm_konfiguracja()
-        f.ShowDialog(CType(Me, Form))
+        f.ShowDialog(Me)
         f.Close()
         f.Dispose()
     End Sub
@@ -269,7 +269,7 @@ Public Class Form1
     ''' are skipped and the result is False. Each array is emptied first, so the repeated calls made
     ''' after creating fields leave no stale entries.
     ''' </summary>
-    Private Function Init_Form()
+    Private Function Init_Form() As Boolean
         Dim _res As Boolean = True
         Dim _DtKhKonfig As New DataTable
         Dim _DtTwKonfig As New DataTable
@@ -295,7 +295,7 @@ Public Class Form1
                     KhPolaWlasne(i - 1) = New PolaWlasne(-19999999, "", "", 0, "", True)
                     KhPolaWlasne(i - 1).NazwaPola = ("Pole Własne " & i.ToString) + IIf(IsDBNull(_DtKhKonfig.Rows(0)("khp_Nazwa" + i.ToString)), "", IIf(_DtKhKonfig.Rows(0)("khp_Nazwa" + i.ToString).ToString.Trim.Length > 0, (": " + _DtKhKonfig.Rows(0)("khp_Nazwa" + i.ToString)), ""))
                     KhPolaWlasne(i - 1).PoleSQL = "kh_Pole" + i.ToString
-                    KhPolaWlasne(i - 1).IDPola = CDbl(i.ToString) * -1
+                    KhPolaWlasne(i - 1).IDPola = -i
                     KhPolaWlasne(i - 1).TypPola = 0 'tekst
                 Next
             Else
@@ -364,7 +364,7 @@ Public Class Form1
         '************************ POBIERAM PODSTAWOWE INFORMACJE O PARAMETRACH TOWARÓW
         ReDim TwPolaWlasne(-1)
         ' The product list starts with three fixed columns with ids -1 to -3. Built-in fields
-        ' follow at indices 3 to 10 with ids -4 to -11 ((i + 3) * -1, so i = 1 gives -4), and
+        ' follow at indices 3 to 10 with ids -4 to -11 (-(i + 3), so i = 1 gives -4), and
         ' extended fields start at index 11.
         ReDim Preserve TwPolaWlasne(2)
         TwPolaWlasne(0) = New PolaWlasne(-19999999, "", "", 0, "", True)
@@ -397,7 +397,7 @@ Public Class Form1
                     TwPolaWlasne(i + 2) = New PolaWlasne(-19999999, "", "", 0, "", True)
                     TwPolaWlasne(i + 2).NazwaPola = ("Pole Własne " & i.ToString) + IIf(IsDBNull(_DtKhKonfig.Rows(0)("twp_Nazwa" + i.ToString)), "", IIf(_DtKhKonfig.Rows(0)("twp_Nazwa" + i.ToString).ToString.Trim.Length > 0, (": " + _DtKhKonfig.Rows(0)("twp_Nazwa" + i.ToString)), ""))
                     TwPolaWlasne(i + 2).PoleSQL = "tw_Pole" + i.ToString
-                    TwPolaWlasne(i + 2).IDPola = (CDbl(i.ToString) + 3) * -1
+                    TwPolaWlasne(i + 2).IDPola = -(i + 3)
                     TwPolaWlasne(i + 2).TypPola = 0 'tekst
                 Next
             End If
@@ -504,7 +504,7 @@ Public Class Form1
                 Else
                     If Not FormKonfig.com_dll Then
                         If String.IsNullOrEmpty(FormKonfig.SQLWybranaBaza) Then
-                            FormKonfig.ShowDialog(CType(Me, Form))
+                            FormKonfig.ShowDialog(Me)
                         End If
                     Else
                         Myconn.GTUserId = FormKonfig.com_GTUserID
@@ -535,13 +535,12 @@ Public Class Form1
                     End If
                     End
                 Else
-                    FormKonfig.ShowDialog(CType(Me, Form))
+                    FormKonfig.ShowDialog(Me)
                     If FormKonfig.fmResult Then
                         Myconn.GTMagazynId = -1
                         Myconn.GTUserId = -1
                         Myconn.GTUserNazwiskoImie = ""
                         Myconn.GTUserHaslo = ""
-                        Myconn.GTMagazynId = -1
                         Myconn.GTKasaId = -1
                     Else
                         Exit Sub
@@ -561,7 +560,7 @@ Public Class Form1
             Myconn.SqlConn.Close()
             End
         End If
-        If Not UstawSQL(Myconn, Reg_Proj, CType(Me, Form)) Then
+        If Not UstawSQL(Myconn, Reg_Proj, Me) Then
             zapisz_log("Błąd połączenia z bazą podmiotu", True)
             If SynchAutomatZK Or SynchAutomatALL Then
                 '-----------------------------------------------------------
@@ -1039,7 +1038,6 @@ Public Class Form1
         Dim _strPlatnikEmailGodne As String
         Dim _BodyHTML As String = ""
 
-        _BodyHTML = ""
         _BodyHTML = "<html>" & vbNewLine & "<head>" & vbNewLine & "<title>Zamówienie</title>" & vbNewLine & "<BODY>" & vbNewLine & "<STYLE>" & vbNewLine &
                   vbTab & ".right {text-align: right;}" & vbNewLine &
                   vbTab & ".center {text-align: center;}" & vbNewLine & "</STYLE>" & vbNewLine & "<style type=""text/css"">" & vbNewLine & "<!--" & vbNewLine &
@@ -1081,8 +1079,7 @@ Public Class Form1
         _SQLPozB += "group by case when ob_DoId is NULL then ob_Id else ob_DoId END ) as K JOIN dok_Pozycja as P on P.ob_Id = K.ob_Id LEFT JOIN dok_Pozycja as Z on Z.ob_Id = P.ob_DoId " & vbNewLine
         _SQLPozB += "LEFT JOIN dbo.tw__towar T ON P.ob_TowId=T.tw_id LEFT JOIN dbo.pw_Dane PW ON PW.pwd_TypObiektu=-14 AND PW.pwd_IdObiektu=T.tw_id " & vbNewLine
         _SQLPozB += "WHERE P.ob_DokHanId=XYZTR ORDER BY ob_dokHanId, ob_DokHanLp, ob_Id"
-        _SQLPozA = _SQLPozB
-        _SQLPozA = _SQLPozA.Replace("=XYZTR", "=" & DokId.ToString)
+        _SQLPozA = _SQLPozB.Replace("=XYZTR", "=" & DokId.ToString)
         _SQLA = "SELECT D.*, ISNULL (O.adrh_Nazwa,'') as adrO_Nazwa, ISNULL (O.adrh_Adres,'') as adrO_Adres, ISNULL (O.adrh_Kod,'')+' '+ISNULL (O.adrh_Miejscowosc,'') as adrO_Miejscowosc, " & vbNewLine
         _SQLA += "ISNULL (S.adrh_Nazwa,'') as adrD_Nazwa, ISNULL (S.adrh_Adres,'') as adrD_Adres, ISNULL (S.adrh_Kod,'')+' '+ISNULL (S.adrh_Miejscowosc,'') as adrD_Miejscowosc, " & vbNewLine
         _SQLA += "ISNULL (A.adrh_Adres,'') as adrh_Adres, ISNULL (A.adrh_Kod,'')+' '+ISNULL (A.adrh_Miejscowosc,'') as adrh_Miejscowosc, "
