@@ -296,7 +296,7 @@ Public Class Form1
                     KhPolaWlasne(i - 1).NazwaPola = ("Pole Własne " & i.ToString) + IIf(IsDBNull(_DtKhKonfig.Rows(0)("khp_Nazwa" + i.ToString)), "", IIf(_DtKhKonfig.Rows(0)("khp_Nazwa" + i.ToString).ToString.Trim.Length > 0, (": " + _DtKhKonfig.Rows(0)("khp_Nazwa" + i.ToString)), ""))
                     KhPolaWlasne(i - 1).PoleSQL = "kh_Pole" + i.ToString
                     KhPolaWlasne(i - 1).IDPola = -i
-                    KhPolaWlasne(i - 1).TypPola = 0 'tekst
+                    KhPolaWlasne(i - 1).TypPola = enumPolaWlTyp.Tekst
                 Next
             Else
                 blad("Błąd ustawienia odczytu danych pól własnych kontrahentów.")
@@ -373,15 +373,15 @@ Public Class Form1
         TwPolaWlasne(0).NazwaPola = "Symbol towaru"
         TwPolaWlasne(0).PoleSQL = "tw_symbol"
         TwPolaWlasne(0).IDPola = -1
-        TwPolaWlasne(0).TypPola = 0 'tekst
+        TwPolaWlasne(0).TypPola = enumPolaWlTyp.Tekst
         TwPolaWlasne(1).NazwaPola = "Symbol dostwcy towaru"
         TwPolaWlasne(1).PoleSQL = "tw_DostSymbol"
         TwPolaWlasne(1).IDPola = -2
-        TwPolaWlasne(1).TypPola = 0 'tekst
+        TwPolaWlasne(1).TypPola = enumPolaWlTyp.Tekst
         TwPolaWlasne(2).NazwaPola = "Podstawowy Kod kreskowy (EAN)"
         TwPolaWlasne(2).PoleSQL = "tw_PodstKodKresk"
         TwPolaWlasne(2).IDPola = -3
-        TwPolaWlasne(2).TypPola = 0 'tekst
+        TwPolaWlasne(2).TypPola = enumPolaWlTyp.Tekst
 
         If _res Then
             _res = sql_Select(Myconn.SqlConn, _res, _DtKhKonfig, "SELECT twp_Nazwa1, twp_Nazwa2, twp_Nazwa3, twp_Nazwa4, twp_Nazwa5, twp_Nazwa6, " & _
@@ -398,7 +398,7 @@ Public Class Form1
                     TwPolaWlasne(i + 2).NazwaPola = ("Pole Własne " & i.ToString) + IIf(IsDBNull(_DtKhKonfig.Rows(0)("twp_Nazwa" + i.ToString)), "", IIf(_DtKhKonfig.Rows(0)("twp_Nazwa" + i.ToString).ToString.Trim.Length > 0, (": " + _DtKhKonfig.Rows(0)("twp_Nazwa" + i.ToString)), ""))
                     TwPolaWlasne(i + 2).PoleSQL = "tw_Pole" + i.ToString
                     TwPolaWlasne(i + 2).IDPola = -(i + 3)
-                    TwPolaWlasne(i + 2).TypPola = 0 'tekst
+                    TwPolaWlasne(i + 2).TypPola = enumPolaWlTyp.Tekst
                 Next
             End If
 
@@ -1083,14 +1083,14 @@ Public Class Form1
         _SQLA = "SELECT D.*, ISNULL (O.adrh_Nazwa,'') as adrO_Nazwa, ISNULL (O.adrh_Adres,'') as adrO_Adres, ISNULL (O.adrh_Kod,'')+' '+ISNULL (O.adrh_Miejscowosc,'') as adrO_Miejscowosc, " & vbNewLine
         _SQLA += "ISNULL (S.adrh_Nazwa,'') as adrD_Nazwa, ISNULL (S.adrh_Adres,'') as adrD_Adres, ISNULL (S.adrh_Kod,'')+' '+ISNULL (S.adrh_Miejscowosc,'') as adrD_Miejscowosc, " & vbNewLine
         _SQLA += "ISNULL (A.adrh_Adres,'') as adrh_Adres, ISNULL (A.adrh_Kod,'')+' '+ISNULL (A.adrh_Miejscowosc,'') as adrh_Miejscowosc, "
-        ' A field of type 5 holds an id into sl_Wlasny, so its name is joined in. This is the type
-        ' of the dispatch field created in ZalozPolaWlasne. Any other type is shown as stored, and
-        ' 'Nie określono' stands in when the value is NULL.
-        _SQLA += "ISNULL (A.adrh_Nazwa,'') as adrh_Nazwa, ISNULL (" + IIf(PodajNazwePola(IdPolaEnum.FSWysylka).TypPola = 5, "W.sw_Nazwa", PodajNazwePola(IdPolaEnum.FSWysylka).PoleSQL) + ",'Nie określono') as Kurier, ISNULL (PW." & _
+        ' A field of type nCałkowita holds an id into sl_Wlasny, so its name is joined in. This is
+        ' the type of the dispatch field created in ZalozPolaWlasne. Any other type is shown as
+        ' stored, and 'Nie określono' stands in when the value is NULL.
+        _SQLA += "ISNULL (A.adrh_Nazwa,'') as adrh_Nazwa, ISNULL (" + IIf(PodajNazwePola(IdPolaEnum.FSWysylka).TypPola = enumPolaWlTyp.nCałkowita, "W.sw_Nazwa", PodajNazwePola(IdPolaEnum.FSWysylka).PoleSQL) + ",'Nie określono') as Kurier, ISNULL (PW." & _
                  PodajNazwePola(IdPolaEnum.FSNumerListu).PoleSQL & ",'') as KurierNr " + vbNewLine
         _SQLA += "FROM dbo.dok__Dokument D LEFT JOIN dbo.pw_Dane PW ON PW.pwd_IdObiektu=D.dok_id AND PW.pwd_TypObiektu IN (-2,-9,-16,-28,-33,-34) " & vbNewLine
         _SQLA += "LEFT JOIN dbo.adr_Historia A ON D.dok_PlatnikAdreshId=A.adrh_id LEFT JOIN dbo.adr_Historia O ON D.dok_OdbiorcaAdreshId=O.adrh_id " & vbNewLine
-        _SQLA += "LEFT JOIN dbo.adr_Historia S ON D.dok_AdresDostawyAdreshId=S.adrh_id " + IIf(PodajNazwePola(IdPolaEnum.FSWysylka).TypPola = 5, "LEFT JOIN dbo.sl_Wlasny W ON W.sw_Id=PW." + PodajNazwePola(IdPolaEnum.FSWysylka).PoleSQL, "") + " WHERE D.dok_id="
+        _SQLA += "LEFT JOIN dbo.adr_Historia S ON D.dok_AdresDostawyAdreshId=S.adrh_id " + IIf(PodajNazwePola(IdPolaEnum.FSWysylka).TypPola = enumPolaWlTyp.nCałkowita, "LEFT JOIN dbo.sl_Wlasny W ON W.sw_Id=PW." + PodajNazwePola(IdPolaEnum.FSWysylka).PoleSQL, "") + " WHERE D.dok_id="
         _SQLB = "SELECT D.dok_DataWyst, D.dok_NrPelny, ISNULL (D.dok_NrPelnyOryg,'') as dok_NrPelnyOryg, ISNULL (D.dok_DoDokId,-1) as dok_DoDokId, D.dok_DoDokNrPelny, D.dok_CenyTyp, D.dok_WartNetto, D.dok_WartBrutto, D.dok_Waluta, D.dok_WalutaKurs, D.dok_Status, D.dok_StatusEx, D.dok_TerminRealizacji, " & vbNewLine
         _SQLB += "ISNULL (A.adrh_Nazwa,'') as adrh_Nazwa, ISNULL (A.adrh_Adres,'') as adrh_Adres, ISNULL (A.adrh_Kod,'')+' '+ISNULL (A.adrh_Miejscowosc,'') as adrh_Miejscowosc, ISNULL (PW." & PodajNazwePola(IdPolaEnum.ZamowienieEmail).PoleSQL & ",'') as ZKEmail, D.dok_PlatnikAdreshId, " & vbNewLine
         _SQLB += "ISNULL (PK." & PodajNazwePola(IdPolaEnum.KontrahentEmail).PoleSQL & ",'') as KhEmail, ISNULL (KH.kh_EMail,'') as KhEmailGl, ISNULL (PW." & PodajNazwePola(IdPolaEnum.ZamowienieStatus).PoleSQL & ",-1) as StatusWys, ISNULL (DW.dok_Id,-1) as dok_WZId, ISNULL (DW.dok_NrPelny,'') as dok_WZNr, " & vbNewLine
