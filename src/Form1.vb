@@ -158,7 +158,7 @@ Public Class Form1
     ''' With KeyPreview on, F5 reaches the form first, and SuppressKeyPress keeps it from the
     ''' focused control.
     ''' </summary>
-    Private Sub Form1_PreviewKeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
+    Private Sub Form1_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         If e.KeyCode = Keys.F5 Then
             e.SuppressKeyPress = True
             lb_odswiez_LinkClicked(Nothing, Nothing)
@@ -182,68 +182,68 @@ Public Class Form1
     ''' into SQL text, so the configured ids must match a loaded field.
     ''' </summary>
     Private Function PodajNazwePola(RodzajPola As IdPolaEnum) As PolaWlasne
-        Dim PoleEmail As New PolaWlasne(-19999999, "", "", 0, "", True)
-        PoleEmail.NazwaPola = ""
-        PoleEmail.IDPola = -65535
-        PoleEmail.TypPola = -1
-        PoleEmail.PoleSQL = ""
+        Dim WybranePole As New PolaWlasne(-19999999, "", "", 0, "", True)
+        WybranePole.NazwaPola = ""
+        WybranePole.IDPola = -65535
+        WybranePole.TypPola = -1
+        WybranePole.PoleSQL = ""
         Select Case RodzajPola
             Case IdPolaEnum.FSNumerListu
                 For i = 0 To FSPolaWlasne.Length - 1
                     If FSPolaWlasne(i).IDPola = konf.VInt6 Then
-                        PoleEmail.PoleSQL = FSPolaWlasne(i).PoleSQL
-                        PoleEmail.IDPola = FSPolaWlasne(i).IDPola
-                        PoleEmail.TypPola = FSPolaWlasne(i).TypPola
-                        PoleEmail.NazwaPola = FSPolaWlasne(i).NazwaPola
+                        WybranePole.PoleSQL = FSPolaWlasne(i).PoleSQL
+                        WybranePole.IDPola = FSPolaWlasne(i).IDPola
+                        WybranePole.TypPola = FSPolaWlasne(i).TypPola
+                        WybranePole.NazwaPola = FSPolaWlasne(i).NazwaPola
                     End If
                 Next
             Case IdPolaEnum.FSWysylka
                 For i = 0 To FSPolaWlasne.Length - 1
                     If FSPolaWlasne(i).IDPola = konf.VInt5 Then
-                        PoleEmail.PoleSQL = FSPolaWlasne(i).PoleSQL
-                        PoleEmail.IDPola = FSPolaWlasne(i).IDPola
-                        PoleEmail.TypPola = FSPolaWlasne(i).TypPola
-                        PoleEmail.NazwaPola = FSPolaWlasne(i).NazwaPola
+                        WybranePole.PoleSQL = FSPolaWlasne(i).PoleSQL
+                        WybranePole.IDPola = FSPolaWlasne(i).IDPola
+                        WybranePole.TypPola = FSPolaWlasne(i).TypPola
+                        WybranePole.NazwaPola = FSPolaWlasne(i).NazwaPola
                     End If
                 Next
             Case IdPolaEnum.KontrahentEmail
                 For i = 0 To KhPolaWlasne.Length - 1
                     If KhPolaWlasne(i).IDPola = konf.VInt2 Then
-                        PoleEmail.PoleSQL = KhPolaWlasne(i).PoleSQL
-                        PoleEmail.IDPola = KhPolaWlasne(i).IDPola
-                        PoleEmail.TypPola = KhPolaWlasne(i).TypPola
-                        PoleEmail.NazwaPola = KhPolaWlasne(i).NazwaPola
+                        WybranePole.PoleSQL = KhPolaWlasne(i).PoleSQL
+                        WybranePole.IDPola = KhPolaWlasne(i).IDPola
+                        WybranePole.TypPola = KhPolaWlasne(i).TypPola
+                        WybranePole.NazwaPola = KhPolaWlasne(i).NazwaPola
                     End If
                 Next
             Case IdPolaEnum.SymbolTowaru
                 For i = 0 To TwPolaWlasne.Length - 1
                     If TwPolaWlasne(i).IDPola = konf.VInt9 Then
-                        PoleEmail.PoleSQL = TwPolaWlasne(i).PoleSQL
-                        PoleEmail.IDPola = TwPolaWlasne(i).IDPola
-                        PoleEmail.TypPola = TwPolaWlasne(i).TypPola
-                        PoleEmail.NazwaPola = TwPolaWlasne(i).NazwaPola
+                        WybranePole.PoleSQL = TwPolaWlasne(i).PoleSQL
+                        WybranePole.IDPola = TwPolaWlasne(i).IDPola
+                        WybranePole.TypPola = TwPolaWlasne(i).TypPola
+                        WybranePole.NazwaPola = TwPolaWlasne(i).NazwaPola
                     End If
                 Next
             Case IdPolaEnum.ZamowienieEmail
                 For i = 0 To ZamPolaWlasne.Length - 1
                     If ZamPolaWlasne(i).IDPola = konf.VInt4 Then
-                        PoleEmail.PoleSQL = ZamPolaWlasne(i).PoleSQL
-                        PoleEmail.IDPola = ZamPolaWlasne(i).IDPola
-                        PoleEmail.TypPola = ZamPolaWlasne(i).TypPola
-                        PoleEmail.NazwaPola = ZamPolaWlasne(i).NazwaPola
+                        WybranePole.PoleSQL = ZamPolaWlasne(i).PoleSQL
+                        WybranePole.IDPola = ZamPolaWlasne(i).IDPola
+                        WybranePole.TypPola = ZamPolaWlasne(i).TypPola
+                        WybranePole.NazwaPola = ZamPolaWlasne(i).NazwaPola
                     End If
                 Next
             Case IdPolaEnum.ZamowienieStatus
                 For i = 0 To ZamPolaWlasne.Length - 1
                     If ZamPolaWlasne(i).IDPola = konf.VInt3 Then
-                        PoleEmail.PoleSQL = ZamPolaWlasne(i).PoleSQL
-                        PoleEmail.IDPola = ZamPolaWlasne(i).IDPola
-                        PoleEmail.TypPola = ZamPolaWlasne(i).TypPola
-                        PoleEmail.NazwaPola = ZamPolaWlasne(i).NazwaPola
+                        WybranePole.PoleSQL = ZamPolaWlasne(i).PoleSQL
+                        WybranePole.IDPola = ZamPolaWlasne(i).IDPola
+                        WybranePole.TypPola = ZamPolaWlasne(i).TypPola
+                        WybranePole.NazwaPola = ZamPolaWlasne(i).NazwaPola
                     End If
                 Next
         End Select
-        Return PoleEmail
+        Return WybranePole
     End Function
 
     ''' <summary>
@@ -252,9 +252,9 @@ Public Class Form1
     ''' </summary>
     Private Function IloscProcesowProgramu() As Integer
         Dim Licznik As Integer = 0
-        Dim ListOP As Process() = Process.GetProcesses()
-        For i As Integer = 0 To ListOP.Length - 1
-            If String.Compare(ListOP(i).ProcessName.Trim.ToUpper, StartowyExe.ToUpper) = 0 Then
+        Dim Procesy As Process() = Process.GetProcesses()
+        For i As Integer = 0 To Procesy.Length - 1
+            If String.Compare(Procesy(i).ProcessName.Trim.ToUpper, StartowyExe.ToUpper) = 0 Then
                 Licznik += 1
             End If
         Next
@@ -446,7 +446,7 @@ Public Class Form1
     ''' mailed and the process ends.
     ''' </summary>
     Private Sub Form1_Start()
-        Dim Connected As Boolean = True
+        Dim WysylkaBezBledow As Boolean = True
         Dim FormKonfig As New fm_konfiguracja_bazy
         Dim LoginForm As GT_Login
         Dim tr As SqlClient.SqlTransaction = Nothing
@@ -814,24 +814,24 @@ Public Class Form1
         ' only /ZK the process ends there; with /FS the dispatch notices follow if VBool2 is on.
         ' The copy count is checked before each stage.
         If SynchAutomatZK Or SynchAutomatALL Then
-            ' Connected turns False only for another running copy or a failed order query;
+            ' WysylkaBezBledow turns False only for another running copy or a failed order query;
             ' per-order errors are mailed inside WysylkaPowiadomien.
-            Connected = True 'Czy wysyłka przebiegła bez błędów
+            WysylkaBezBledow = True 'Czy wysyłka przebiegła bez błędów
             'Najpierw potwierdzenia przyjęcia zamówienia
             zapisz_log("Automatyczna wysyłka potwierdzeń przyjęcia zamówienia", True)
             If IloscProcesowProgramu() > 1 Then
                 zapisz_log("Pracuje więcej kopii programu na tym stanowisku. Wysyłka nie jest możliwa.", False)
-                Connected = False
+                WysylkaBezBledow = False
             Else
-                If Not WysylkaPowiadomien(2, True) Then Connected = False
+                If Not WysylkaPowiadomien(2, True) Then WysylkaBezBledow = False
                 zapisz_log("Zakończono wysyłkę", True)
                 If konf.VBool1 Then
                     zapisz_log("Automatyczna wysyłka potwierdzeń o gotowości do realizacji", True)
                     If IloscProcesowProgramu() > 1 Then
                         zapisz_log("Pracuje więcej kopii programu na tym stanowisku. Wysyłka nie jest możliwa.", False)
-                        Connected = False
+                        WysylkaBezBledow = False
                     Else
-                        If Not WysylkaPowiadomien(3, True) Then Connected = False
+                        If Not WysylkaPowiadomien(3, True) Then WysylkaBezBledow = False
                     End If
                     zapisz_log("Zakończono wysyłkę", True)
                 End If
@@ -842,18 +842,18 @@ Public Class Form1
                     SqlClient.SqlConnection.ClearAllPools()
                 Catch ex As Exception
                 End Try
-                If Not Connected Then WyslijLogEmail()
+                If Not WysylkaBezBledow Then WyslijLogEmail()
                 End
             End If
         End If
         If SynchAutomatALL AndAlso konf.VBool2 Then
             zapisz_log("Automatyczna wysyłka potwierdzeń wydania towaru", True)
-            Connected = True
+            WysylkaBezBledow = True
             If IloscProcesowProgramu() > 1 Then
                 zapisz_log("Pracuje więcej kopii programu na tym stanowisku. Wysyłka nie jest możliwa.", False)
-                Connected = False
+                WysylkaBezBledow = False
             Else
-                If Not WysylkaPowiadomien(4, True) Then Connected = False
+                If Not WysylkaPowiadomien(4, True) Then WysylkaBezBledow = False
             End If
             zapisz_log("Zakończono wysyłkę", True)
             Try
@@ -862,7 +862,7 @@ Public Class Form1
             Catch ex As Exception
 
             End Try
-            If Not Connected Then WyslijLogEmail()
+            If Not WysylkaBezBledow Then WyslijLogEmail()
             End
         End If
 
@@ -950,17 +950,17 @@ Public Class Form1
         Dim _res As Boolean = True
         Dim _DtFs As New DataTable
         Dim _DtZamow As New DataTable
-        Dim _DtKorFS As New DataTable
+        Dim _DtWZ As New DataTable
         Dim _DtFSPoz As New DataTable
         Dim _DtZamPoz As New DataTable
-        Dim _DtKorZK As New DataTable
+        Dim _DtWZDoFS As New DataTable
         Dim _DtLogWysylki As New DataTable
         Dim _SQLA As String
         Dim _SQLB As String
         Dim _SQLPozA As String
         Dim _SQLPozB As String
-        Dim _SQLKorFS As String
-        Dim _SqlDok As String
+        Dim _SQLWZ As String
+        Dim _SQLWZDoFS As String
         Dim ParWysylki(6) As SqlParameter
 
         ' Kinds outside 2 to 4 return an empty string, which callers read as success; nothing is
@@ -1035,7 +1035,7 @@ Public Class Form1
         Dim _intWZId As Integer = -1
         Dim _strZKEmail As String
         Dim _strPlatnikEmail As String
-        Dim _strPlatnikEmailGodne As String
+        Dim _strPlatnikEmailGlowny As String
         Dim _BodyHTML As String = ""
 
         _BodyHTML = "<html>" & vbNewLine & "<head>" & vbNewLine & "<title>Zamówienie</title>" & vbNewLine & "<BODY>" & vbNewLine & "<STYLE>" & vbNewLine &
@@ -1052,9 +1052,9 @@ Public Class Form1
         _BodyHTML += msgBody.Replace(vbNewLine, "<br>")
         '---------------------------------------------
         '------------------------START-przygotowywanie poleceń SQL i pobieranie danych  ------------------------
-        Dim _DrZamA As DataRow = Nothing
+        Dim _DrZam As DataRow = Nothing
         Dim _DrFS As DataRow = Nothing
-        Dim _DrKorFS As DataRow = Nothing
+        Dim _DrWZ As DataRow = Nothing
 
 
         ' Lines are grouped by the head of their chain (ob_DoId, or ob_Id for a line that points
@@ -1110,44 +1110,44 @@ Public Class Form1
         ' The WZ query differs from the sales-document query only in the object types whose
         ' extended fields it joins. The replaced text must stay exactly as written in _SQLA, or
         ' the replace silently does nothing.
-        _SQLKorFS = _SQLA.Replace("(-2,-9,-16,-28,-33,-34)", "(-4,-44,-45)")
+        _SQLWZ = _SQLA.Replace("(-2,-9,-16,-28,-33,-34)", "(-4,-44,-45)")
 
-        _SqlDok = "SELECT dok_Id, dok_Typ, dok_NrPelny FROM dbo.dok__Dokument WHERE dok_Typ=11 AND dok_DoDokId="
+        _SQLWZDoFS = "SELECT dok_Id, dok_Typ, dok_NrPelny FROM dbo.dok__Dokument WHERE dok_Typ=11 AND dok_DoDokId="
         '----------------------------------BEGIN -wysyłam poszczególne polecenia  -------------------------------------
         _res = sql_Select(Myconn.SqlConn, _res, _DtZamow, _SQLB)
         ' Exactly one row is required. Several sales documents pointing at the order make the DF
         ' join return several rows, which ends in the read error below with nothing sent or
         ' logged.
         If _res AndAlso _DtZamow.Rows.Count = 1 Then '---- Wszystko ok I jest Dokument
-            _DrZamA = _DtZamow.Rows(0)
-            _dt_ZkData = _DrZamA("dok_DataWyst")
-            _dt_zakTermRealizacji = _DrZamA("dok_TerminRealizacji")
-            _strZKNr = _DrZamA("dok_NrPelny").ToString
-            _strZKKlientNr = _DrZamA("dok_NrPelnyOryg").ToString
-            _decZKKur = _DrZamA("dok_WalutaKurs")
-            _strZKWaluta = _DrZamA("dok_Waluta").ToString
-            Dim _iZKStatus As Integer = _DrZamA("dok_Status")
-            Dim _iZKStatusEx As Integer = _DrZamA("dok_StatusEx")
-            Dim _iCenaTyp As Integer = _DrZamA("dok_CenyTyp")
-            _strPlatnikFirma = _DrZamA("adrh_Nazwa").ToString
+            _DrZam = _DtZamow.Rows(0)
+            _dt_ZkData = _DrZam("dok_DataWyst")
+            _dt_zakTermRealizacji = _DrZam("dok_TerminRealizacji")
+            _strZKNr = _DrZam("dok_NrPelny").ToString
+            _strZKKlientNr = _DrZam("dok_NrPelnyOryg").ToString
+            _decZKKur = _DrZam("dok_WalutaKurs")
+            _strZKWaluta = _DrZam("dok_Waluta").ToString
+            Dim _iZKStatus As Integer = _DrZam("dok_Status")
+            Dim _iZKStatusEx As Integer = _DrZam("dok_StatusEx")
+            Dim _iCenaTyp As Integer = _DrZam("dok_CenyTyp")
+            _strPlatnikFirma = _DrZam("adrh_Nazwa").ToString
             If _decZKKur > 0 Then
-                _decZKNetto = Math.Round(_DrZamA("dok_WartNetto") / _decZKKur, 2)
-                _decZKBrutto = Math.Round(_DrZamA("dok_WartBrutto") / _decZKKur, 2)
+                _decZKNetto = Math.Round(_DrZam("dok_WartNetto") / _decZKKur, 2)
+                _decZKBrutto = Math.Round(_DrZam("dok_WartBrutto") / _decZKKur, 2)
             Else
                 _decZKNetto = 0
                 _decZKBrutto = 0
             End If
-            _strZKEmail = _DrZamA("ZKEmail").ToString
-            _strPlatnikEmail = _DrZamA("KhEmail").ToString
-            _strPlatnikEmailGodne = _DrZamA("KhEmailGl").ToString
+            _strZKEmail = _DrZam("ZKEmail").ToString
+            _strPlatnikEmail = _DrZam("KhEmail").ToString
+            _strPlatnikEmailGlowny = _DrZam("KhEmailGl").ToString
             'Kolejność adresów: email z zamówienia, email z pola kontrahenta, email główny kontrahenta
             If emailDo.Trim.Length = 0 Then
                 If _strZKEmail.Trim.Length > 0 Then
                     emailDo = _strZKEmail
                 ElseIf _strPlatnikEmail.Trim.Length > 0 Then
                     emailDo = _strPlatnikEmail.Trim
-                ElseIf konf.VBool4 AndAlso _strPlatnikEmailGodne.Trim.Length > 0 Then
-                    emailDo = _strPlatnikEmailGodne.Trim
+                ElseIf konf.VBool4 AndAlso _strPlatnikEmailGlowny.Trim.Length > 0 Then
+                    emailDo = _strPlatnikEmailGlowny.Trim
                 Else
                     ' A missing address sets _res to False, which skips the placeholder filling
                     ' and the send below; the message is added to the result.
@@ -1155,8 +1155,8 @@ Public Class Form1
                     _Wynik += "Brak adresu email do wysyłki zamówienia"
                 End If
             End If
-            _intFSId = _DrZamA("dok_FSid")
-            _intWZId = _DrZamA("dok_WZId")
+            _intFSId = _DrZam("dok_FSid")
+            _intWZId = _DrZam("dok_WZId")
             _res = sql_Select(Myconn.SqlConn, _res, _DtZamPoz, _SQLPozA)
             If _res Then
                 ' dok_FSid comes from the DF join; a positive id means a sales document exists for
@@ -1166,12 +1166,12 @@ Public Class Form1
                     _res = sql_Select(Myconn.SqlConn, _res, _DtFSPoz, _SQLPozB.Replace("=XYZTR", "=" & _intFSId.ToString))
                     ' The WZ whose dok_DoDokId is the invoice is looked up only as a fallback
                     ' source of courier data when the invoice has none.
-                    _res = sql_Select(Myconn.SqlConn, _res, _DtKorZK, _SqlDok & _intFSId.ToString)
-                    If _res AndAlso _DtKorZK.Rows.Count = 1 Then
-                        _intWZId = _DtKorZK.Rows(0)("dok_Id")
+                    _res = sql_Select(Myconn.SqlConn, _res, _DtWZDoFS, _SQLWZDoFS & _intFSId.ToString)
+                    If _res AndAlso _DtWZDoFS.Rows.Count = 1 Then
+                        _intWZId = _DtWZDoFS.Rows(0)("dok_Id")
                         If _intWZId > 0 Then
-                            _res = sql_Select(Myconn.SqlConn, _res, _DtKorFS, _SQLKorFS & _intWZId.ToString)
-                            If _res AndAlso _DtKorFS.Rows.Count = 1 Then _DrKorFS = _DtKorFS.Rows(0)
+                            _res = sql_Select(Myconn.SqlConn, _res, _DtWZ, _SQLWZ & _intWZId.ToString)
+                            If _res AndAlso _DtWZ.Rows.Count = 1 Then _DrWZ = _DtWZ.Rows(0)
                         End If
                     End If
                     ' Amounts are shown in the document currency: stored values divided by the
@@ -1195,13 +1195,13 @@ Public Class Form1
                         ' when the invoice has none.
                         If _DrFS("Kurier").ToString.Trim.Length > 0 Then
                             _strWysKurier = _DrFS("Kurier").ToString.Trim
-                        ElseIf _DrKorFS IsNot Nothing AndAlso _DrKorFS("Kurier").ToString.Trim.Length > 0 Then
-                            _strWysKurier = _DrKorFS("Kurier").ToString.Trim
+                        ElseIf _DrWZ IsNot Nothing AndAlso _DrWZ("Kurier").ToString.Trim.Length > 0 Then
+                            _strWysKurier = _DrWZ("Kurier").ToString.Trim
                         End If
                         If _DrFS("KurierNr").ToString.Trim.Length > 0 Then
                             _strFSNrListu = _DrFS("KurierNr").ToString.Trim
-                        ElseIf _DrKorFS IsNot Nothing AndAlso _DrKorFS("KurierNr").ToString.Trim.Length > 0 Then
-                            _strFSNrListu = _DrKorFS("KurierNr").ToString.Trim
+                        ElseIf _DrWZ IsNot Nothing AndAlso _DrWZ("KurierNr").ToString.Trim.Length > 0 Then
+                            _strFSNrListu = _DrWZ("KurierNr").ToString.Trim
                         End If
                         'Możliwe opcje
                         'Adres wysyłki to Adres dostawy
@@ -1227,49 +1227,49 @@ Public Class Form1
                         _strWysMiasto = _DrFS("adrh_Miejscowosc").ToString.Trim
                     End If
                 ElseIf _intWZId > 0 Then    '---- Nie ma FS - sprawdzam dokument WZ do zamówienia
-                    _res = sql_Select(Myconn.SqlConn, _res, _DtKorFS, _SQLKorFS & _intWZId.ToString)
+                    _res = sql_Select(Myconn.SqlConn, _res, _DtWZ, _SQLWZ & _intWZId.ToString)
                     _res = sql_Select(Myconn.SqlConn, _res, _DtFSPoz, _SQLPozB.Replace("=XYZTR", "=" & _intWZId.ToString))
-                    If _res AndAlso _DtKorFS.Rows.Count = 1 Then
-                        If Not IsDBNull(_DtKorFS.Rows(0)("dok_DoDokId")) AndAlso _DtKorFS.Rows(0)("dok_DoDokId") > 0 Then  '---- Sprawdzam czy WZ jest powiązana z dokumentem sprzedaży
-                            _intFSId = _DtKorFS.Rows(0)("dok_DoDokId")
+                    If _res AndAlso _DtWZ.Rows.Count = 1 Then
+                        If Not IsDBNull(_DtWZ.Rows(0)("dok_DoDokId")) AndAlso _DtWZ.Rows(0)("dok_DoDokId") > 0 Then  '---- Sprawdzam czy WZ jest powiązana z dokumentem sprzedaży
+                            _intFSId = _DtWZ.Rows(0)("dok_DoDokId")
                             _res = sql_Select(Myconn.SqlConn, _res, _DtFs, _SQLA & _intFSId.ToString)
                             If _res AndAlso _DtFs.Rows.Count = 1 Then _DrFS = _DtFs.Rows(0)
                         End If
                         If _res Then
-                            _DrKorFS = _DtKorFS.Rows(0)
-                            _strFSWaluta = _DrKorFS("dok_Waluta")
-                            _decFSKur = _DrKorFS("dok_WalutaKurs")
-                            _strFSNr = _DrKorFS("dok_NrPelny")
-                            _DT_FsData = _DrKorFS("dok_DataWyst")
-                            _strOdbiorcaFirma = _DrKorFS("adrh_Nazwa").ToString
+                            _DrWZ = _DtWZ.Rows(0)
+                            _strFSWaluta = _DrWZ("dok_Waluta")
+                            _decFSKur = _DrWZ("dok_WalutaKurs")
+                            _strFSNr = _DrWZ("dok_NrPelny")
+                            _DT_FsData = _DrWZ("dok_DataWyst")
+                            _strOdbiorcaFirma = _DrWZ("adrh_Nazwa").ToString
                             If _decFSKur > 0 Then
-                                _decFSNetto = Math.Round(_DrKorFS("dok_WartNetto") / _decFSKur, 2)
-                                _decFSBrutto = Math.Round(_DrKorFS("dok_WartBrutto") / _decFSKur, 2)
+                                _decFSNetto = Math.Round(_DrWZ("dok_WartNetto") / _decFSKur, 2)
+                                _decFSBrutto = Math.Round(_DrWZ("dok_WartBrutto") / _decFSKur, 2)
                             Else
                                 _decFSNetto = 0
                                 _decFSBrutto = 0
                             End If
                             If _DrFS IsNot Nothing AndAlso _DrFS("Kurier").ToString.Trim.Length > 0 Then
                                 _strWysKurier = _DrFS("Kurier").ToString.Trim
-                            ElseIf _DrKorFS IsNot Nothing AndAlso _DrKorFS("Kurier").ToString.Trim.Length > 0 Then
-                                _strWysKurier = _DrKorFS("Kurier").ToString.Trim
+                            ElseIf _DrWZ IsNot Nothing AndAlso _DrWZ("Kurier").ToString.Trim.Length > 0 Then
+                                _strWysKurier = _DrWZ("Kurier").ToString.Trim
                             End If
                             If _DrFS IsNot Nothing AndAlso _DrFS("KurierNr").ToString.Trim.Length > 0 Then
                                 _strFSNrListu = _DrFS("KurierNr").ToString.Trim
-                            ElseIf _DrKorFS IsNot Nothing AndAlso _DrKorFS("KurierNr").ToString.Trim.Length > 0 Then
-                                _strFSNrListu = _DrKorFS("KurierNr").ToString.Trim
+                            ElseIf _DrWZ IsNot Nothing AndAlso _DrWZ("KurierNr").ToString.Trim.Length > 0 Then
+                                _strFSNrListu = _DrWZ("KurierNr").ToString.Trim
                             End If
-                            If Not IsDBNull(_DrKorFS("dok_AdresDostawyAdreshId")) AndAlso _DrKorFS("dok_AdresDostawyAdreshId") > 0 Then
-                                If _DrKorFS("adrD_Adres").ToString.Trim.Length > 0 OrElse _DrKorFS("adrD_Miejscowosc").ToString.Trim.Length > 0 Then
-                                    _strWysUlica = _DrKorFS("adrD_Adres").ToString.Trim
-                                    _strWysMiasto = _DrKorFS("adrD_Miejscowosc").ToString.Trim
+                            If Not IsDBNull(_DrWZ("dok_AdresDostawyAdreshId")) AndAlso _DrWZ("dok_AdresDostawyAdreshId") > 0 Then
+                                If _DrWZ("adrD_Adres").ToString.Trim.Length > 0 OrElse _DrWZ("adrD_Miejscowosc").ToString.Trim.Length > 0 Then
+                                    _strWysUlica = _DrWZ("adrD_Adres").ToString.Trim
+                                    _strWysMiasto = _DrWZ("adrD_Miejscowosc").ToString.Trim
                                     GoTo DalejNaDokumentSprzedazy
                                 End If
                             End If
-                            If Not IsDBNull(_DrKorFS("dok_OdbiorcaAdreshId")) AndAlso _DrKorFS("dok_OdbiorcaAdreshId") > 0 Then
-                                If _DrKorFS("adrO_Adres").ToString.Trim.Length > 0 OrElse _DrKorFS("adrO_Miejscowosc").ToString.Trim.Length > 0 Then
-                                    _strWysUlica = _DrKorFS("adrO_Adres").ToString.Trim
-                                    _strWysMiasto = _DrKorFS("adrO_Miejscowosc").ToString.Trim
+                            If Not IsDBNull(_DrWZ("dok_OdbiorcaAdreshId")) AndAlso _DrWZ("dok_OdbiorcaAdreshId") > 0 Then
+                                If _DrWZ("adrO_Adres").ToString.Trim.Length > 0 OrElse _DrWZ("adrO_Miejscowosc").ToString.Trim.Length > 0 Then
+                                    _strWysUlica = _DrWZ("adrO_Adres").ToString.Trim
+                                    _strWysMiasto = _DrWZ("adrO_Miejscowosc").ToString.Trim
                                     GoTo DalejNaDokumentSprzedazy
                                 End If
                             End If
@@ -1328,15 +1328,15 @@ DalejNaDokumentSprzedazy:
             If Not test Then
                 If String.IsNullOrEmpty(_StrWyn.Trim) Then
                     '-----------------------------jesli jest wysłany mail to aktualizacja statusu wysyłki ZK---------------
-                    Dim _digRodzaj As Integer = RodzajWysylki + 1
+                    Dim _intNowyStatus As Integer = RodzajWysylki + 1
                     ' The status written is the next stage, skipping stages switched off in the
                     ' configuration. After a stage 2 send with VBool1 off, 3 becomes 4. With
                     ' VBool2 also off it becomes 5, the value listed as all notices sent.
-                    If _digRodzaj = 3 AndAlso Not konf.VBool1 Then _digRodzaj += 1
-                    If _digRodzaj = 4 AndAlso Not konf.VBool2 Then _digRodzaj += 1
+                    If _intNowyStatus = 3 AndAlso Not konf.VBool1 Then _intNowyStatus += 1
+                    If _intNowyStatus = 4 AndAlso Not konf.VBool2 Then _intNowyStatus += 1
                     ' Only the order's existing pw_Dane row is updated; an order without one gets
                     ' no row inserted.
-                    _SQLA = "UPDATE dbo.pw_Dane SET " & PodajNazwePola(IdPolaEnum.ZamowienieStatus).PoleSQL & "=" & (_digRodzaj).ToString & " WHERE pwd_TypObiektu=-8 AND pwd_IdObiektu=" & DokId.ToString
+                    _SQLA = "UPDATE dbo.pw_Dane SET " & PodajNazwePola(IdPolaEnum.ZamowienieStatus).PoleSQL & "=" & (_intNowyStatus).ToString & " WHERE pwd_TypObiektu=-8 AND pwd_IdObiektu=" & DokId.ToString
                     _res = sql_Exec(Myconn.SqlConn, True, _SQLA)
                     If Not _res Then _Wynik += " Błąd aktualizacji statusu wysyłki Email w zamówieniu."
                 End If
@@ -1355,9 +1355,9 @@ DalejNaDokumentSprzedazy:
                 ParWysylki(4) = New SqlParameter("@ST", If(_StrWyn.Trim.Length = 0, 1, 0))
                 ParWysylki(4).SqlDbType = SqlDbType.Int
                 ' eml_dokPlatnikAdreshId is NOT NULL, so a missing payer address is stored as -1.
-                ParWysylki(5) = New SqlParameter("@ADRH", If(Not IsDBNull(_DrZamA("dok_PlatnikAdreshId")), _DrZamA("dok_PlatnikAdreshId"), -1))
+                ParWysylki(5) = New SqlParameter("@ADRH", If(Not IsDBNull(_DrZam("dok_PlatnikAdreshId")), _DrZam("dok_PlatnikAdreshId"), -1))
                 ParWysylki(5).SqlDbType = SqlDbType.Int
-                ParWysylki(6) = New SqlParameter("@NR", If(Not IsDBNull(_DrZamA("dok_NrPelny")), _DrZamA("dok_NrPelny").ToString, ""))
+                ParWysylki(6) = New SqlParameter("@NR", If(Not IsDBNull(_DrZam("dok_NrPelny")), _DrZam("dok_NrPelny").ToString, ""))
                 ParWysylki(6).SqlDbType = SqlDbType.NVarChar
                 If Not sql_Exec(Myconn.SqlConn, True, _SQLA, Nothing, Nothing, ParWysylki) Then
                     _Wynik += vbNewLine + "  !!!! Błąd zapisu do logu informacji o wysyłce Email"
@@ -1423,8 +1423,8 @@ DalejNaDokumentSprzedazy:
     ''' </summary>
     Sub ZalozPolaWlasne()
         Dim Ok As Boolean = False
-        Dim ord, jdm, jdz, jdn As Integer
-        Dim int_twp_Pole As Integer
+        Dim ord, NoweId, PierwszeIdWpisu, PierwszeIdPola As Integer
+        Dim TypObiektu As Integer
         Dim ResTr As Boolean = True
         Dim sql(-1) As String
         Dim Typy() As Integer = {-2, -33, -34, -4, -44, -45}
@@ -1449,47 +1449,47 @@ DalejNaDokumentSprzedazy:
                 ' entries. With six types that is 15 statements, indices 0 to 14.
                 ReDim Preserve sql(Typy.Length + 8)
                 Try
-                    Dim streq As String = ZnajdzWolnePoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.Slownik, Typy)
-                    If streq.Length > 0 Then
+                    Dim WolnaKolumna As String = ZnajdzWolnePoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.Slownik, Typy)
+                    If WolnaKolumna.Length > 0 Then
                         tr = Myconn.SqlConn.BeginTransaction
                         ResTr = True
                         ' Ids are reserved inside the transaction: one for the dictionary, one per
                         ' object type for the fields, and eight for the entries inserted below. If
                         ' any of them comes back 0 or less, nothing is inserted.
-                        jdm = tbl_insIdent_max_id(Myconn.SqlConn, "sl__Slownik", 1, tr)
-                        jdn = tbl_insIdent_max_id(Myconn.SqlConn, "pw_Pole", Typy.Length, tr)
-                        jdz = tbl_insIdent_max_id(Myconn.SqlConn, "sl_Wlasny", 8, tr)
-                        If jdm > 0 AndAlso jdn > 0 AndAlso jdz > 0 Then
+                        NoweId = tbl_insIdent_max_id(Myconn.SqlConn, "sl__Slownik", 1, tr)
+                        PierwszeIdPola = tbl_insIdent_max_id(Myconn.SqlConn, "pw_Pole", Typy.Length, tr)
+                        PierwszeIdWpisu = tbl_insIdent_max_id(Myconn.SqlConn, "sl_Wlasny", 8, tr)
+                        If NoweId > 0 AndAlso PierwszeIdPola > 0 AndAlso PierwszeIdWpisu > 0 Then
                             ord = 0
-                            sql(ord) = "INSERT INTO dbo.sl__Slownik (sl_Id,sl_Nazwa,sl_Opis,sl_Programy) VALUES (" & jdm.ToString & ",'Sposób wysyłki towaru','Słownik zawiera możliwe sposoby wysyłki towaru odbiór własny/transport własny/kurierzy',4097)"
+                            sql(ord) = "INSERT INTO dbo.sl__Slownik (sl_Id,sl_Nazwa,sl_Opis,sl_Programy) VALUES (" & NoweId.ToString & ",'Sposób wysyłki towaru','Słownik zawiera możliwe sposoby wysyłki towaru odbiór własny/transport własny/kurierzy',4097)"
                             ord += 1
-                            For Each int_twp_Pole In Typy
-                                ' Field ids run jdn + ord - 1, with ord starting at 1. With jdn =
-                                ' 120 the six fields get 120 to 125, matching the Typy.Length ids
-                                ' reserved above.
+                            For Each TypObiektu In Typy
+                                ' Field ids run PierwszeIdPola + ord - 1, with ord starting at 1.
+                                ' With PierwszeIdPola = 120 the six fields get 120 to 125, matching
+                                ' the Typy.Length ids reserved above.
                                 sql(ord) = "INSERT INTO dbo.pw_Pole (pwp_Id,pwp_TypObiektu,pwp_Pole,pwp_Typ,pwp_Format,pwp_Nazwa,pwp_RodzajSlownika,pwp_Wymagane,pwp_IdSlownika,pwp_Select,pwp_SortSelect) VALUES (" &
-                                    (jdn + ord - 1).ToString & "," & int_twp_Pole.ToString & "," & str2sqlQuot(streq, False) & ",5,0,'Sposób wysyłki towaru',0,0," & jdm.ToString & ",'SELECT sw_Id, sw_Nazwa FROM sl_Wlasny WHERE sw_SlownikId = " & jdm.ToString & "',0)"
+                                    (PierwszeIdPola + ord - 1).ToString & "," & TypObiektu.ToString & "," & str2sqlQuot(WolnaKolumna, False) & ",5,0,'Sposób wysyłki towaru',0,0," & NoweId.ToString & ",'SELECT sw_Id, sw_Nazwa FROM sl_Wlasny WHERE sw_SlownikId = " & NoweId.ToString & "',0)"
                                 If Myconn.GTWersja >= 4400 Then 'od wersji 4.401 dla kazdego pola własnego należy utworzyć dostępność na każdym typie dokumentu
-                                    sql(ord) += Environment.NewLine + "INSERT INTO dbo.pw_RelacjaDokDef (pwr_IdPwp,pwr_IdDokDef,pwr_Dostepne) VALUES (" & (jdn + ord - 1).ToString & ",0,1)"
+                                    sql(ord) += Environment.NewLine + "INSERT INTO dbo.pw_RelacjaDokDef (pwr_IdPwp,pwr_IdDokDef,pwr_Dostepne) VALUES (" & (PierwszeIdPola + ord - 1).ToString & ",0,1)"
                                 End If
                                 ord += 1
                             Next
-                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & jdz.ToString & "," & jdm.ToString & ",'Odbiór własny')"
+                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & PierwszeIdWpisu.ToString & "," & NoweId.ToString & ",'Odbiór własny')"
                             ord += 1
-                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (jdz + 1).ToString & "," & jdm.ToString & ",'Transport własny')"
+                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (PierwszeIdWpisu + 1).ToString & "," & NoweId.ToString & ",'Transport własny')"
                             ord += 1
-                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (jdz + 2).ToString & "," & jdm.ToString & ",'DHL')"
+                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (PierwszeIdWpisu + 2).ToString & "," & NoweId.ToString & ",'DHL')"
                             ord += 1
-                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (jdz + 3).ToString & "," & jdm.ToString & ",'UPS')"
+                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (PierwszeIdWpisu + 3).ToString & "," & NoweId.ToString & ",'UPS')"
                             ord += 1
-                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (jdz + 4).ToString & "," & jdm.ToString & ",'GLS')"
+                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (PierwszeIdWpisu + 4).ToString & "," & NoweId.ToString & ",'GLS')"
                             ord += 1
-                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (jdz + 5).ToString & "," & jdm.ToString & ",'Schenker')"
+                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (PierwszeIdWpisu + 5).ToString & "," & NoweId.ToString & ",'Schenker')"
 
                             ord += 1
-                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (jdz + 6).ToString & "," & jdm.ToString & ",'Siódemka')"
+                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (PierwszeIdWpisu + 6).ToString & "," & NoweId.ToString & ",'Siódemka')"
                             ord += 1
-                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (jdz + 7).ToString & "," & jdm.ToString & ",'Poczta Polska')"
+                            sql(ord) = "INSERT INTO dbo.sl_Wlasny (sw_Id,sw_SlownikId,sw_Nazwa) VALUES (" & (PierwszeIdWpisu + 7).ToString & "," & NoweId.ToString & ",'Poczta Polska')"
                             ord += 1
                             ResTr = sql_Exec(Myconn.SqlConn, ResTr, sql, "Błąd dodania słownia wysyłki", tr)
                             If ResTr Then
@@ -1497,7 +1497,7 @@ DalejNaDokumentSprzedazy:
                                 ' The first id of the range belongs to Typy(0) = -2, the object
                                 ' type that Init_Form loads into FSPolaWlasne and that
                                 ' PodajNazwePola searches for FSWysylka. Keep -2 first in Typy.
-                                konf.VInt5 = jdn '- konf.VInt5 przechowuje Id pola własnego "Sposób wysyłki"
+                                konf.VInt5 = PierwszeIdPola '- konf.VInt5 przechowuje Id pola własnego "Sposób wysyłki"
                                 konf.WriteConfig()
                             Else
                                 tr.Rollback()
@@ -1526,9 +1526,9 @@ DalejNaDokumentSprzedazy:
         If ResTr Then
             ' ResTr stays True when the dictionary step was declined or skipped as existing. It
             ' turns False only after a failed attempt, which stops all later fields.
-            jdm = ZalozPoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.Tekst, "Numer Listu Przewozowego", "FS/WZ", Typy, False, False, True, 0, -1, "", Nothing)
-            If jdm > 0 Then
-                konf.VInt6 = jdm
+            NoweId = ZalozPoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.Tekst, "Numer Listu Przewozowego", "FS/WZ", Typy, False, False, True, 0, -1, "", Nothing)
+            If NoweId > 0 Then
+                konf.VInt6 = NoweId
                 konf.WriteConfig()
             End If
         End If
@@ -1537,18 +1537,18 @@ DalejNaDokumentSprzedazy:
         If ResTr Then
             ' The list of this field is read from ralsaza_OpisStatusuWysylki, which Form1_Start
             ' creates before this method runs.
-            jdm = ZalozPoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.SQL, "Status Wysyłki Powiadomienia", "ZK", New Integer() {-8}, False, False, False, 0, -1, "SELECT sle_Id, sle_Opis FROM dbo.ralsaza_OpisStatusuWysylki ORDER BY sle_Id", 2)
-            If jdm > 0 Then
-                konf.VInt3 = jdm
+            NoweId = ZalozPoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.SQL, "Status Wysyłki Powiadomienia", "ZK", New Integer() {-8}, False, False, False, 0, -1, "SELECT sle_Id, sle_Opis FROM dbo.ralsaza_OpisStatusuWysylki ORDER BY sle_Id", 2)
+            If NoweId > 0 Then
+                konf.VInt3 = NoweId
                 konf.WriteConfig()
             End If
         End If
         Call Init_Form()
         '****************** Email maila WYsylanego emaila
         If ResTr Then
-            jdm = ZalozPoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.Tekst, "Adres E-mail Powiadomienia ZK", "ZK", New Integer() {-8}, False, False, True, 0, -1, "", Nothing)
-            If jdm > 0 Then
-                konf.VInt4 = jdm
+            NoweId = ZalozPoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.Tekst, "Adres E-mail Powiadomienia ZK", "ZK", New Integer() {-8}, False, False, True, 0, -1, "", Nothing)
+            If NoweId > 0 Then
+                konf.VInt4 = NoweId
                 konf.WriteConfig()
             End If
         End If
@@ -1556,9 +1556,9 @@ DalejNaDokumentSprzedazy:
         '****************** Email klienta Emaila WYsylanego email
         If ResTr Then
             If Ok Then
-                jdm = ZalozPoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.Tekst, "Adres E-mail Powiadomienia", "Kontrahenta", New Integer() {-12}, False, False, True, 0, -1, "", Nothing)
-                If jdm > 0 Then
-                    konf.VInt2 = jdm
+                NoweId = ZalozPoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.Tekst, "Adres E-mail Powiadomienia", "Kontrahenta", New Integer() {-12}, False, False, True, 0, -1, "", Nothing)
+                If NoweId > 0 Then
+                    konf.VInt2 = NoweId
                     konf.WriteConfig()
                 End If
             Else
@@ -1566,10 +1566,10 @@ DalejNaDokumentSprzedazy:
                 ' returns its number, and the stored setting is the matching negative IDPola, e.g.
                 ' 3 gives kh_Pole3 and -3. That is why Init_Form must reload KhPolaWlasne before
                 ' the search.
-                jdm = ZalozPoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.StandardoweKontrahenci, "Adres E-mail", "Kontrahenta", New Integer() {-12}, False, False, True, 0, -1, "", Nothing)
-                If jdm > 0 AndAlso Init_Form() Then
+                NoweId = ZalozPoleWlasne(Myconn.SqlConn, PolaWlasneTypEnum.StandardoweKontrahenci, "Adres E-mail", "Kontrahenta", New Integer() {-12}, False, False, True, 0, -1, "", Nothing)
+                If NoweId > 0 AndAlso Init_Form() Then
                     For Each Pw As PolaWlasne In KhPolaWlasne
-                        If Pw.PoleSQL = "kh_Pole" + jdm.ToString Then
+                        If Pw.PoleSQL = "kh_Pole" + NoweId.ToString Then
                             konf.VInt2 = Pw.IDPola
                             konf.WriteConfig()
                             Exit For
@@ -1682,7 +1682,7 @@ DalejNaDokumentSprzedazy:
         Dim SQL As String
         Dim Col As DataColumn
         ' The end day is extended to 23:59:59 so entries from the last selected day are included.
-        Dim lk_Do = New DateTime(WybranyOkres.DataDo.Year, WybranyOkres.DataDo.Month, WybranyOkres.DataDo.Day, 23, 59, 59)
+        Dim KoniecOkresu = New DateTime(WybranyOkres.DataDo.Year, WybranyOkres.DataDo.Month, WybranyOkres.DataDo.Day, 23, 59, 59)
         If Not PrgInit Then Exit Sub
         SQL = "SELECT eml_DateTime, eml_dokNrPelny, adrh_Nazwa, CASE WHEN eml_Status=1 THEN 'OK' ELSE 'BŁĄD' END as Status, " & vbNewLine
         SQL += "CASE eml_Rodzaj WHEN 1 THEN 'Nie wysyłać' WHEN 2 THEN 'Przyjęcie' WHEN 3 THEN 'Zatwierdzenie' WHEN 4 THEN 'Realizacji' WHEN 5 THEN 'Wysłano kompet' END as Rodzaj, " & vbNewLine
@@ -1690,7 +1690,7 @@ DalejNaDokumentSprzedazy:
         SQL += "FROM dbo.ralsaza_LogWysylkiEmail L LEFT JOIN dbo.ralsaza_OpisStatusuWysylki O ON L.eml_Rodzaj=sle_Id LEFT JOIN dbo.adr_Historia A ON L.eml_dokPlatnikAdreshId=A.adrh_id " & vbNewLine
         ' Combo index 1 lists eml_Status = 0 (failed) and index 2 lists eml_Status = 1 (sent);
         ' index 0 lists all.
-        SQL += "WHERE eml_DateTime BETWEEN " & dt2str(WybranyOkres.DataOd, Daty2StrEnum.Dt2StrSQL) & " AND " & dt2str(lk_Do, Daty2StrEnum.Dt2StrSQLCzas) &
+        SQL += "WHERE eml_DateTime BETWEEN " & dt2str(WybranyOkres.DataOd, Daty2StrEnum.Dt2StrSQL) & " AND " & dt2str(KoniecOkresu, Daty2StrEnum.Dt2StrSQLCzas) &
             If(cmb_log_Status.SelectedIndex > 0, " AND eml_Status=" + (cmb_log_Status.SelectedIndex - 1).ToString, "") & " " & vbNewLine
         SQL += "ORDER BY eml_DateTime DESC"
         If sql_Select(Myconn.SqlConn, True, DTLog, SQL, "Błąd odczytu LOGu wysyłki") Then
