@@ -10,16 +10,16 @@ Public Class fm_konfiguracja
     Friend OpcMag As New Wybor_Opcji
 
     Private Sub bt_zapisz_Click(sender As Object, e As EventArgs) Handles bt_zapisz.Click
-        Dim poprawny As Integer
+        Dim SmtpPort As Integer
         ' The password is checked untrimmed, so spaces alone count as a password. The alert test
         ' button trims it and would reject that.
         If tx_email_alert.Text.Trim.Length = 0 Or tx_email_od.Text.Trim.Length = 0 Or tx_smtp_server.Text.Trim.Length = 0 Or tx_smtp_login.Text.Trim.Length = 0 Or tx_smtp_haslo.Text.Length = 0 Or tx_smtp_port.Text.Trim.Length = 0 Then
             TipShowUni(gr_email, ToolTip1, "Błędna konfiguracja serwerów e-mail", True)
             Exit Sub
         End If
-        ' Accepts ports 1 to 65534. poprawny is reused below as konf.VInt1, so this check must run
+        ' Accepts ports 1 to 65534. SmtpPort is stored below as konf.VInt1, so this check must run
         ' before the With block. For example "587" is stored as 587.
-        If Not (IsNumeric(tx_smtp_port.Text)) OrElse Not (Integer.TryParse(tx_smtp_port.Text, poprawny)) OrElse poprawny <= 0 OrElse poprawny >= 65535 Then
+        If Not (IsNumeric(tx_smtp_port.Text)) OrElse Not (Integer.TryParse(tx_smtp_port.Text, SmtpPort)) OrElse SmtpPort <= 0 OrElse SmtpPort >= 65535 Then
             TipShowUni(tx_smtp_port, ToolTip1, "Błędy port", True)
             Exit Sub
         End If
@@ -95,7 +95,7 @@ Public Class fm_konfiguracja
             ' Stored encoded. Load reverses this with PassDeCode.
             .VStr4 = PassCode(tx_smtp_haslo.Text)
             .VStr5 = tx_smtp_server.Text.Trim
-            .VInt1 = poprawny
+            .VInt1 = SmtpPort
             .VInt2 = Form1.KhPolaWlasne(cmb_pole_kh_email.SelectedIndex).IDPola
             .VInt3 = Form1.ZamPolaWlasne(cmb_pole_zam_status.SelectedIndex).IDPola
             .VInt4 = Form1.ZamPolaWlasne(cmb_pole_zam_email.SelectedIndex).IDPola
@@ -263,18 +263,18 @@ Public Class fm_konfiguracja
         tx_msgTemat_korekta.Text = Form1.konf2.VStr5
 
         OpcMag.ZaznaczID(Form1.konf2.VStrL8)
-        Dim dt3 As Date = Date.Now
+        Dim DataStartowa As Date = Date.Now
         ' Any empty or unparseable stored date becomes today.
-        If String.IsNullOrEmpty(Form1.konf2.VStr4) OrElse Form1.konf2.VStr4.Length <= 0 OrElse Not IsDate(Form1.konf2.VStr4) OrElse Not Date.TryParse(Form1.konf2.VStr4, dt3) Then
-            dt3 = Date.Now
+        If String.IsNullOrEmpty(Form1.konf2.VStr4) OrElse Form1.konf2.VStr4.Length <= 0 OrElse Not IsDate(Form1.konf2.VStr4) OrElse Not Date.TryParse(Form1.konf2.VStr4, DataStartowa) Then
+            DataStartowa = Date.Now
         End If
-        dt.Value = dt3
+        dt.Value = DataStartowa
     End Sub
 
     Private Sub tx_smtp_port_TextChanged(sender As Object, e As EventArgs) Handles tx_smtp_port.TextChanged
-        Dim poprawny As Integer
+        Dim SmtpPort As Integer
         ' Same port range as save. This only colours the box and blocks nothing.
-        If IsNumeric(tx_smtp_port.Text) AndAlso Integer.TryParse(tx_smtp_port.Text, poprawny) AndAlso poprawny > 0 AndAlso poprawny < 65535 Then
+        If IsNumeric(tx_smtp_port.Text) AndAlso Integer.TryParse(tx_smtp_port.Text, SmtpPort) AndAlso SmtpPort > 0 AndAlso SmtpPort < 65535 Then
             tx_smtp_port.BackColor = Color.White
         Else
             tx_smtp_port.BackColor = Color.Red
@@ -282,19 +282,19 @@ Public Class fm_konfiguracja
     End Sub
 
     Private Sub bt_test_email_alert_Click(sender As Object, e As EventArgs) Handles bt_test_email_alert.Click
-        Dim poprawny As Integer
+        Dim SmtpPort As Integer
         Dim rez As String = ""
         ' Unlike save and the template test buttons, the password is trimmed here.
         If tx_email_alert.Text.Trim.Length = 0 Or tx_email_od.Text.Trim.Length = 0 Or tx_smtp_server.Text.Trim.Length = 0 Or tx_smtp_login.Text.Trim.Length = 0 Or tx_smtp_haslo.Text.Trim.Length = 0 Or tx_smtp_port.Text.Trim.Length = 0 Then
             TipShowUni(gr_email, ToolTip1, "Błędna konfiguracja serwerów e-mail", True)
             Exit Sub
         End If
-        If Not (IsNumeric(tx_smtp_port.Text)) OrElse Not (Integer.TryParse(tx_smtp_port.Text, poprawny)) OrElse poprawny <= 0 OrElse poprawny >= 65535 Then
+        If Not (IsNumeric(tx_smtp_port.Text)) OrElse Not (Integer.TryParse(tx_smtp_port.Text, SmtpPort)) OrElse SmtpPort <= 0 OrElse SmtpPort >= 65535 Then
             TipShowUni(tx_smtp_port, ToolTip1, "Błędy port", True)
             Exit Sub
         End If
         ' An empty result means the send succeeded. Any other text is the error to show.
-        rez = SendEmail(tx_email_od.Text.Trim, tx_email_alert.Text.Trim, tx_smtp_login.Text.Trim, tx_smtp_haslo.Text, tx_smtp_server.Text, "Email testowy alertów", "Email testowy alertów Treść", poprawny, , , ch_SSL.Checked)
+        rez = SendEmail(tx_email_od.Text.Trim, tx_email_alert.Text.Trim, tx_smtp_login.Text.Trim, tx_smtp_haslo.Text, tx_smtp_server.Text, "Email testowy alertów", "Email testowy alertów Treść", SmtpPort, , , ch_SSL.Checked)
         If rez.Length > 0 Then
             blad("~Błąd wysyłki testowego emaila" & vbNewLine & rez)
             Exit Sub
@@ -329,23 +329,23 @@ Public Class fm_konfiguracja
     End Sub
 
     Private Sub bt_email_PrzyjZam_Click(sender As Object, e As EventArgs) Handles bt_email_PrzyjZam.Click
-        Dim i As New DataTable, SmtpPor As Integer, rez As String = ""
+        Dim DtZamowienie As New DataTable, SmtpPort As Integer, rez As String = ""
         If tx_email_alert.Text.Trim.Length = 0 Or tx_email_od.Text.Trim.Length = 0 Or tx_smtp_server.Text.Trim.Length = 0 Or tx_smtp_login.Text.Trim.Length = 0 Or tx_smtp_haslo.Text.Length = 0 Or tx_smtp_port.Text.Trim.Length = 0 Then
             TipShowUni(gr_email, ToolTip1, "Błędna konfiguracja serwerów e-mail", True)
             Exit Sub
         End If
-        If Not (IsNumeric(tx_smtp_port.Text)) OrElse Not (Integer.TryParse(tx_smtp_port.Text, SmtpPor)) OrElse SmtpPor <= 0 OrElse SmtpPor >= 65535 Then
+        If Not (IsNumeric(tx_smtp_port.Text)) OrElse Not (Integer.TryParse(tx_smtp_port.Text, SmtpPort)) OrElse SmtpPort <= 0 OrElse SmtpPort >= 65535 Then
             TipShowUni(tx_smtp_port, ToolTip1, "Błędy port", True)
             Exit Sub
         End If
         Cursor = Cursors.WaitCursor
         ' Uses the newest document of type 16, ordered by issue date then number. The test sends
         ' to the alert address with the current, unsaved texts.
-        If sql_Select(Form1.Myconn.SqlConn, True, i, "SELECT TOP 1 dok_id FROM dbo.dok__dokument WHERE dok_Typ=16 ORDER BY dok_DataWyst DESC, dok_Nr DESC", "Bład odczytu zamówienia", , 1500) Then
-            If i.Rows.Count > 0 Then
+        If sql_Select(Form1.Myconn.SqlConn, True, DtZamowienie, "SELECT TOP 1 dok_id FROM dbo.dok__dokument WHERE dok_Typ=16 ORDER BY dok_DataWyst DESC, dok_Nr DESC", "Bład odczytu zamówienia", , 1500) Then
+            If DtZamowienie.Rows.Count > 0 Then
                 ' The mode argument is 2 here, 3 and 4 in the other two test buttons. Each passes
                 ' its own template and subject.
-                rez = Form1.WysylkaPotwierdzenia(CInt(i.Rows(0).Item("dok_id")), 2, tx_html_przyj_zam.Text, tx_html_przyj_zam_subj.Text, tx_email_od.Text, tx_smtp_server.Text, tx_smtp_login.Text, tx_smtp_haslo.Text, SmtpPor, tx_email_alert.Text, True)
+                rez = Form1.WysylkaPotwierdzenia(CInt(DtZamowienie.Rows(0).Item("dok_id")), 2, tx_html_przyj_zam.Text, tx_html_przyj_zam_subj.Text, tx_email_od.Text, tx_smtp_server.Text, tx_smtp_login.Text, tx_smtp_haslo.Text, SmtpPort, tx_email_alert.Text, True)
                 ' Cursor is reset before the message box. The reset at the end covers the
                 ' query-failure and no-row paths.
                 Cursor = Cursors.Default
@@ -362,19 +362,19 @@ Public Class fm_konfiguracja
     End Sub
 
     Private Sub bt_email_PotwZam_Click(sender As Object, e As EventArgs) Handles bt_email_PotwZam.Click
-        Dim i As New DataTable, SmtpPor As Integer, rez As String = ""
+        Dim DtZamowienie As New DataTable, SmtpPort As Integer, rez As String = ""
         If tx_email_alert.Text.Trim.Length = 0 Or tx_email_od.Text.Trim.Length = 0 Or tx_smtp_server.Text.Trim.Length = 0 Or tx_smtp_login.Text.Trim.Length = 0 Or tx_smtp_haslo.Text.Length = 0 Or tx_smtp_port.Text.Trim.Length = 0 Then
             TipShowUni(gr_email, ToolTip1, "Błędna konfiguracja serwerów e-mail", True)
             Exit Sub
         End If
-        If Not (IsNumeric(tx_smtp_port.Text)) OrElse Not (Integer.TryParse(tx_smtp_port.Text, SmtpPor)) OrElse SmtpPor <= 0 OrElse SmtpPor >= 65535 Then
+        If Not (IsNumeric(tx_smtp_port.Text)) OrElse Not (Integer.TryParse(tx_smtp_port.Text, SmtpPort)) OrElse SmtpPort <= 0 OrElse SmtpPort >= 65535 Then
             TipShowUni(tx_smtp_port, ToolTip1, "Błędy port", True)
             Exit Sub
         End If
         Cursor = Cursors.WaitCursor
-        If sql_Select(Form1.Myconn.SqlConn, True, i, "SELECT TOP 1 dok_id FROM dbo.dok__dokument WHERE dok_Typ=16 ORDER BY dok_DataWyst DESC, dok_Nr DESC", "Bład odczytu zamówienia", , 1500) Then
-            If i.Rows.Count > 0 Then
-                rez = Form1.WysylkaPotwierdzenia(CInt(i.Rows(0).Item("dok_id")), 3, tx_html_potw_zam.Text, tx_html_potw_zam_subj.Text, tx_email_od.Text, tx_smtp_server.Text, tx_smtp_login.Text, tx_smtp_haslo.Text, SmtpPor, tx_email_alert.Text, True)
+        If sql_Select(Form1.Myconn.SqlConn, True, DtZamowienie, "SELECT TOP 1 dok_id FROM dbo.dok__dokument WHERE dok_Typ=16 ORDER BY dok_DataWyst DESC, dok_Nr DESC", "Bład odczytu zamówienia", , 1500) Then
+            If DtZamowienie.Rows.Count > 0 Then
+                rez = Form1.WysylkaPotwierdzenia(CInt(DtZamowienie.Rows(0).Item("dok_id")), 3, tx_html_potw_zam.Text, tx_html_potw_zam_subj.Text, tx_email_od.Text, tx_smtp_server.Text, tx_smtp_login.Text, tx_smtp_haslo.Text, SmtpPort, tx_email_alert.Text, True)
                 Cursor = Cursors.Default
                 If rez.Trim.Length = 0 Then
                     blad("Wysłano powiadomienie poprawnie")
@@ -389,12 +389,12 @@ Public Class fm_konfiguracja
     End Sub
 
     Private Sub bt_email_WysZam_Click(sender As Object, e As EventArgs) Handles bt_email_WysZam.Click
-        Dim i As New DataTable, SmtpPor As Integer, rez As String = ""
+        Dim DtZamowienie As New DataTable, SmtpPort As Integer, rez As String = ""
         If tx_email_alert.Text.Trim.Length = 0 Or tx_email_od.Text.Trim.Length = 0 Or tx_smtp_server.Text.Trim.Length = 0 Or tx_smtp_login.Text.Trim.Length = 0 Or tx_smtp_haslo.Text.Length = 0 Or tx_smtp_port.Text.Trim.Length = 0 Then
             TipShowUni(gr_email, ToolTip1, "Błędna konfiguracja serwerów e-mail", True)
             Exit Sub
         End If
-        If Not (IsNumeric(tx_smtp_port.Text)) OrElse Not (Integer.TryParse(tx_smtp_port.Text, SmtpPor)) OrElse SmtpPor <= 0 OrElse SmtpPor >= 65535 Then
+        If Not (IsNumeric(tx_smtp_port.Text)) OrElse Not (Integer.TryParse(tx_smtp_port.Text, SmtpPort)) OrElse SmtpPort <= 0 OrElse SmtpPort >= 65535 Then
             TipShowUni(tx_smtp_port, ToolTip1, "Błędy port", True)
             Exit Sub
         End If
@@ -402,9 +402,9 @@ Public Class fm_konfiguracja
         ' Picks the newest type 16 document that either has a type 2 or 21 document pointing to
         ' it, or itself points to a type 8 document. The send needs such a linked document to fill
         ' the shipment template.
-        If sql_Select(Form1.Myconn.SqlConn, True, i, "SELECT TOP 1 D.dok_id FROM dbo.dok__dokument D LEFT JOIN dbo.dok__dokument DP ON (D.dok_Id=DP.dok_DoDokId AND DP.dok_Typ IN (2,21)) LEFT JOIN dbo.dok__dokument DZ ON (DZ.dok_Id=D.dok_DoDokId AND DZ.dok_Typ=8) WHERE D.dok_Typ=16 AND (DP.dok_id IS NOT NULL OR DZ.dok_Id IS NOT NULL) ORDER BY D.dok_DataWyst DESC, D.dok_Nr DESC", "Bład odczytu zamówienia", , 1500) Then
-            If i.Rows.Count > 0 Then
-                rez = Form1.WysylkaPotwierdzenia(CInt(i.Rows(0).Item("dok_id")), 4, tx_html_fs.Text, tx_html_fs_subj.Text, tx_email_od.Text, tx_smtp_server.Text, tx_smtp_login.Text, tx_smtp_haslo.Text, SmtpPor, tx_email_alert.Text, True)
+        If sql_Select(Form1.Myconn.SqlConn, True, DtZamowienie, "SELECT TOP 1 D.dok_id FROM dbo.dok__dokument D LEFT JOIN dbo.dok__dokument DP ON (D.dok_Id=DP.dok_DoDokId AND DP.dok_Typ IN (2,21)) LEFT JOIN dbo.dok__dokument DZ ON (DZ.dok_Id=D.dok_DoDokId AND DZ.dok_Typ=8) WHERE D.dok_Typ=16 AND (DP.dok_id IS NOT NULL OR DZ.dok_Id IS NOT NULL) ORDER BY D.dok_DataWyst DESC, D.dok_Nr DESC", "Bład odczytu zamówienia", , 1500) Then
+            If DtZamowienie.Rows.Count > 0 Then
+                rez = Form1.WysylkaPotwierdzenia(CInt(DtZamowienie.Rows(0).Item("dok_id")), 4, tx_html_fs.Text, tx_html_fs_subj.Text, tx_email_od.Text, tx_smtp_server.Text, tx_smtp_login.Text, tx_smtp_haslo.Text, SmtpPort, tx_email_alert.Text, True)
                 ' Unlike the other test buttons, the wait cursor stays until after the message box
                 ' is closed.
                 If rez.Trim.Length = 0 Then
