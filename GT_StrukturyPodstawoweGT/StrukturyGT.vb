@@ -131,7 +131,7 @@ Public Module StrukturyGT
     ''' first unnamed built-in kh_Pole1-8 and returns its number. 0 when it exists, is declined or fails.
     ''' </summary>
     Public Function ZalozPoleWlasne(conn As SqlConnection, typ As PolaWlasneTypEnum, nazwa As String, opis As String, typyObiektow As Integer(),
-                                    b1 As Boolean, b2 As Boolean, b3 As Boolean, i1 As Integer, i2 As Integer, selectSQL As String, domyslna As Object) As Integer
+                                    wymagane As Boolean, rodzajSlownika As Boolean, pytaj As Boolean, formatPola As Integer, idSlownika As Integer, selectSQL As String, domyslna As Object) As Integer
         Dim dt As New DataTable
         Dim wolne = 0
         If typ = PolaWlasneTypEnum.StandardoweKontrahenci Then
@@ -148,7 +148,7 @@ Public Module StrukturyGT
             blad("Pole własne: " & nazwa & " istnieje, więc nie zakładam")
             Return 0
         End If
-        If b3 AndAlso MsgBox("Czy założyć pole własne " & nazwa & " dla " & opis & " ?", MsgBoxStyle.YesNo, "Pytanie pole własne: " & nazwa) <> MsgBoxResult.Yes Then Return 0
+        If pytaj AndAlso MsgBox("Czy założyć pole własne " & nazwa & " dla " & opis & " ?", MsgBoxStyle.YesNo, "Pytanie pole własne: " & nazwa) <> MsgBoxResult.Yes Then Return 0
         If typ = PolaWlasneTypEnum.StandardoweKontrahenci Then
             If wolne = 0 Then
                 blad("Nie ma wolnego pola własnego kontrahenta dla: " & nazwa)
@@ -169,8 +169,8 @@ Public Module StrukturyGT
             Dim wersja = WersjaGT(conn, tr)
             For i = 0 To typyObiektow.Length - 1
                 Dim par = {New SqlParameter("@I", id + i), New SqlParameter("@T", typyObiektow(i)), New SqlParameter("@P", kolumna), New SqlParameter("@Y", TypPw(typ)),
-                           New SqlParameter("@F", i1), New SqlParameter("@N", nazwa), New SqlParameter("@R", If(b2, 1, 0)), New SqlParameter("@W", If(b1, 1, 0)),
-                           New SqlParameter("@S", i2), New SqlParameter("@Q", If(selectSQL, "")), New SqlParameter("@D", If(domyslna, DBNull.Value))}
+                           New SqlParameter("@F", formatPola), New SqlParameter("@N", nazwa), New SqlParameter("@R", If(rodzajSlownika, 1, 0)), New SqlParameter("@W", If(wymagane, 1, 0)),
+                           New SqlParameter("@S", idSlownika), New SqlParameter("@Q", If(selectSQL, "")), New SqlParameter("@D", If(domyslna, DBNull.Value))}
                 ok = sql_Exec(conn, ok, "INSERT INTO dbo.pw_Pole (pwp_Id,pwp_TypObiektu,pwp_Pole,pwp_Typ,pwp_Format,pwp_Nazwa,pwp_RodzajSlownika,pwp_Wymagane,pwp_IdSlownika,pwp_Select,pwp_SortSelect,pwp_Domyslna) " &
                               "VALUES (@I,@T,@P,@Y,@F,@N,@R,@W,@S,@Q,0,@D)", "Błąd zakładania pola własnego " & nazwa, tr, par)
                 If wersja >= 4400 Then ok = sql_Exec(conn, ok, "INSERT INTO dbo.pw_RelacjaDokDef (pwr_IdPwp,pwr_IdDokDef,pwr_Dostepne) VALUES (@I,0,1)", "Błąd zakładania pola własnego " & nazwa, tr, par)

@@ -73,8 +73,8 @@ Public Module Wspolne
         End Select
     End Function
 
-    Public Function str2sqlQuot(s As String, b As Boolean) As String
-        Return If(b, "N'", "'") & s.Replace("'", "''") & "'"
+    Public Function str2sqlQuot(s As String, unicode As Boolean) As String
+        Return If(unicode, "N'", "'") & s.Replace("'", "''") & "'"
     End Function
 
     ''' <summary>Stored passwords are kept as Base64 of their UTF-8 bytes.</summary>
