@@ -1126,9 +1126,6 @@ Public Class Form1
             _strZKKlientNr = _DrZam("dok_NrPelnyOryg").ToString
             _decZKKur = _DrZam("dok_WalutaKurs")
             _strZKWaluta = _DrZam("dok_Waluta").ToString
-            Dim _iZKStatus As Integer = _DrZam("dok_Status")
-            Dim _iZKStatusEx As Integer = _DrZam("dok_StatusEx")
-            Dim _iCenaTyp As Integer = _DrZam("dok_CenyTyp")
             _strPlatnikFirma = _DrZam("adrh_Nazwa").ToString
             If _decZKKur > 0 Then
                 _decZKNetto = Math.Round(_DrZam("dok_WartNetto") / _decZKKur, 2)
