@@ -1333,7 +1333,7 @@ DalejNaDokumentSprzedazy:
                     If _intNowyStatus = 4 AndAlso Not konf.VBool2 Then _intNowyStatus += 1
                     ' Only the order's existing pw_Dane row is updated; an order without one gets
                     ' no row inserted.
-                    _SQLA = "UPDATE dbo.pw_Dane SET " & PodajNazwePola(IdPolaEnum.ZamowienieStatus).PoleSQL & "=" & (_intNowyStatus).ToString & " WHERE pwd_TypObiektu=-8 AND pwd_IdObiektu=" & DokId.ToString
+                    _SQLA = "UPDATE dbo.pw_Dane SET " & PodajNazwePola(IdPolaEnum.ZamowienieStatus).PoleSQL & "=" & _intNowyStatus.ToString & " WHERE pwd_TypObiektu=-8 AND pwd_IdObiektu=" & DokId.ToString
                     _res = sql_Exec(Myconn.SqlConn, True, _SQLA)
                     If Not _res Then _Wynik += " Błąd aktualizacji statusu wysyłki Email w zamówieniu."
                 End If
